@@ -243,7 +243,7 @@ Public Class sysgl_modiinfo
     End Sub
 
     Protected Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Response.Write("<script language=javascript>window.location.href='edit_info.aspx';</script>")
+        Response.Write("<script language=javascript>window.location.href='del_info.aspx';</script>")
     End Sub
 
     Protected Sub Buttona1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buttona1.Click

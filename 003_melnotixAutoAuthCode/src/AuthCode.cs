@@ -1,3 +1,7 @@
+[assembly: System.Web.UI.WebResource("melnotix.AutoAuthCode.script.js", "text/javascript")]
+[assembly: System.Web.UI.WebResource("melnotix.AutoAuthCode.loading.gif", "image/gif")]
+[assembly: System.Web.UI.WebResource("melnotix.AutoAuthCode.ok.jpg", "image/jpeg")]
+[assembly: System.Web.UI.WebResource("melnotix.AutoAuthCode.err.jpg", "image/jpeg")]
 namespace melnotix.AutoAuthCode
 {
     using System;
@@ -311,10 +315,10 @@ namespace melnotix.AutoAuthCode
             if ((CodeStringType & CodeStringTypes.Number) > 0)
                 for (int i =(int) '0'; i <= (int)'9'; i++)
                     rands.Add(i);
-            if ((CodeStringType & CodeStringTypes.LetterUpper) > 0)
+            if ((CodeStringType & CodeStringTypes.UpperLetter) > 0)
                 for (int i = (int)'A'; i <= (int)'Z'; i++)
                     rands.Add(i);
-            if ((CodeStringType & CodeStringTypes.LetterLower) > 0)
+            if ((CodeStringType & CodeStringTypes.LowerLetter) > 0)
                 for (int i = (int)'a'; i <= (int)'z'; i++)
                     rands.Add(i);
             RandomNumberGenerator r = RandomNumberGenerator.Create();

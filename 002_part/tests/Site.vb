@@ -1,0 +1,199 @@
+' The in-process harness: one ASP.NET host for the run, on a copy of the web root with a fresh database made
+' from gwyks.sql. Pages are built by the host from their markup; the tests call their handlers directly.
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Web.Compilation
+Imports System.Web.Hosting
+Imports System.Web.SessionState
+Imports Mono.Data.Sqlite
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class Site
+    Inherits MarshalByRefObject
+
+    Private Shared Host As Site
+    Public Shared ReadOnly Root As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "site")
+    Public Const Admin As String = "lguser=admin; lgpass=admin; QuanXian=%e7%ae%a1%e7%90%86%e5%91%98; bm=%e5%8a%9e%e5%85%ac%e5%ae%a4"
+
+    ' Runs a test's body in the host's domain; a failure there comes back as its text.
+    Public Shared Sub Run(ByVal body As Action)
+        If Host Is Nothing Then
+            Directory.CreateDirectory(Path.Combine(Root, "bin"))
+            Directory.CreateDirectory(Path.Combine(Root, "uploadfile"))
+            For Each dll As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll")
+                File.Copy(dll, Path.Combine(Root, "bin", Path.GetFileName(dll)), True)
+            Next
+            Dim db As String = Path.Combine(Root, "App_Data", "gwyks.db")
+            File.Delete(db)
+            Using conn As New SqliteConnection("Data Source=" & db), cmd As New SqliteCommand(File.ReadAllText(Path.Combine(Root, "App_Data", "gwyks.sql")), conn)
+                conn.Open()
+                cmd.ExecuteNonQuery()
+            End Using
+            Host = CType(ApplicationHost.CreateApplicationHost(GetType(Site), "/", Root), Site)
+            Dim temp As String() = Host.TempFolders()
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() Array.ForEach(temp, Sub(d) If Directory.Exists(d) Then Directory.Delete(d, True))
+        End If
+        Dim failure As String = Host.Invoke(body)
+        If failure IsNot Nothing Then Throw New Xunit.Sdk.XunitException(failure)
+    End Sub
+
+    Public Function Invoke(ByVal body As Action) As String
+        Try
+            body()
+            Return Nothing
+        Catch ex As Exception
+            Return ex.ToString()
+        End Try
+    End Function
+
+    Public Function TempFolders() As String()
+        Return {HttpRuntime.CodegenDir, AppDomain.CurrentDomain.SetupInformation.CachePath}
+    End Function
+
+    Public Overrides Function InitializeLifetimeService() As Object
+        Return Nothing
+    End Function
+
+    ' Builds the page at path from its markup for a request with these cookies (and a POST body if one is given).
+    Public Shared Function Open(ByVal path As String, Optional ByVal query As String = "", Optional ByVal cookies As String = Admin,
+                                Optional ByVal body As Byte() = Nothing, Optional ByVal contentType As String = "application/x-www-form-urlencoded") As Page
+        Dim context As New HttpContext(New Request(path, query, cookies, body, contentType))
+        HttpContext.Current = context
+        SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", New SessionStateItemCollection(),
+            New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
+        GetType(HttpContext).GetMethod("BeginTimeoutPossible", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(context, Nothing)
+        Dim page As Page = CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), Page)
+        page.EnableEventValidation = False
+        GetType(Page).GetMethod("SetContext", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, {context})
+        page.GetType().GetMethod("FrameworkInitialize", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, Nothing)
+        Return page
+    End Function
+
+    ' Runs the code as a request would, stopping where Response.End or Response.Redirect stops the request.
+    Public Shared Sub Act(ByVal code As Action)
+        Try
+            code()
+        Catch ex As ThreadAbortException
+            Thread.ResetAbort()
+        Catch ex As TargetInvocationException When TypeOf ex.InnerException Is ThreadAbortException
+            Thread.ResetAbort()
+        End Try
+    End Sub
+
+    ' A button's click, a check box's change or a grid row's command, raised as a post back raises it.
+    Public Shared Sub Click(ByVal control As Control)
+        Act(Sub() CType(control, IPostBackEventHandler).RaisePostBackEvent(""))
+    End Sub
+
+    Public Shared Sub Click(ByVal page As Page, ByVal id As String)
+        Click(page.FindControl(id))
+    End Sub
+
+    Public Shared Sub Command(ByVal page As Page, ByVal grid As String, ByVal row As Integer, ByVal name As String)
+        Dim item As DataGridItem = CType(page.FindControl(grid), DataGrid).Items(row)
+        Click(item.Cells(item.Cells.Count - If(name = "Edit", 2, 1)).Controls(0))
+    End Sub
+
+    Public Shared Function Box(ByVal page As Page, ByVal id As String) As TextBox
+        Return CType(page.FindControl(id), TextBox)
+    End Function
+
+    Public Shared Sub Fill(ByVal page As Page, ParamArray ByVal pairs As String())
+        For i As Integer = 0 To pairs.Length - 1 Step 2
+            Box(page, pairs(i)).Text = pairs(i + 1)
+        Next
+    End Sub
+
+    Public Shared Function Output(ByVal page As Page) As String
+        page.Response.Flush()
+        Return CType(CType(HttpContext.Current, IServiceProvider).GetService(GetType(HttpWorkerRequest)), Request).Text
+    End Function
+
+    Public Shared Function Query(ByVal sql As String) As Object
+        Using conn As New SqliteConnection("Data Source=" & Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data", "gwyks.db")), cmd As New SqliteCommand(sql, conn)
+            conn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Public Shared Function Upload(ByVal field As String, ByVal name As String, ByVal content As String) As Byte()
+        Return System.Text.Encoding.UTF8.GetBytes("--b" & vbCrLf & "Content-Disposition: form-data; name=""" & field & """; filename=""" & name & """" & vbCrLf &
+            "Content-Type: application/octet-stream" & vbCrLf & vbCrLf & content & vbCrLf & "--b--" & vbCrLf)
+    End Function
+
+    Private Class Request
+        Inherits SimpleWorkerRequest
+
+        Private ReadOnly Page, QueryText, Cookies, ContentType As String
+        Private ReadOnly Body As Byte()
+        Private ReadOnly Sent As New MemoryStream
+
+        Public Sub New(ByVal page As String, ByVal query As String, ByVal cookies As String, ByVal body As Byte(), ByVal contentType As String)
+            MyBase.New(page, query, TextWriter.Null)
+            Me.Page = "/" & page
+            QueryText = query
+            Me.Cookies = cookies
+            Me.Body = body
+            Me.ContentType = contentType
+        End Sub
+
+        Public ReadOnly Property Text As String
+            Get
+                Return System.Text.Encoding.UTF8.GetString(Sent.ToArray())
+            End Get
+        End Property
+
+        Public ReadOnly Property Bytes As Byte()
+            Get
+                Return Sent.ToArray()
+            End Get
+        End Property
+
+        Public Overrides Function GetFilePath() As String
+            Return Page
+        End Function
+
+        Public Overrides Function GetUriPath() As String
+            Return Page
+        End Function
+
+        Public Overrides Function GetPathInfo() As String
+            Return ""
+        End Function
+
+        Public Overrides Function GetRawUrl() As String
+            Return Page & If(QueryText = "", "", "?" & QueryText)
+        End Function
+
+        Public Overrides Function GetFilePathTranslated() As String
+            Return Path.Combine(HttpRuntime.AppDomainAppPath, Page.Substring(1))
+        End Function
+
+        Public Overrides Function GetHttpVerbName() As String
+            Return If(Body Is Nothing, "GET", "POST")
+        End Function
+
+        Public Overrides Function GetKnownRequestHeader(ByVal index As Integer) As String
+            Select Case index
+                Case HeaderCookie : Return Cookies
+                Case HeaderContentType : Return If(Body Is Nothing, Nothing, ContentType)
+                Case HeaderContentLength : Return If(Body Is Nothing, Nothing, Body.Length.ToString())
+            End Select
+            Return MyBase.GetKnownRequestHeader(index)
+        End Function
+
+        Public Overrides Function GetPreloadedEntityBody() As Byte()
+            Return Body
+        End Function
+
+        Public Overrides Function IsEntireEntityBodyIsPreloaded() As Boolean
+            Return True
+        End Function
+
+        Public Overrides Sub SendResponseFromMemory(ByVal data As Byte(), ByVal length As Integer)
+            Sent.Write(data, 0, length)
+        End Sub
+    End Class
+End Class
