@@ -15,10 +15,20 @@ Public Class Site
 
     Private Shared Host As Site
     Public Shared ReadOnly Root As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "site")
+    Public Shared ReadOnly Session As New SessionStateItemCollection
     Public Const Admin As String = "lguser=admin; lgpass=admin; QuanXian=%e7%ae%a1%e7%90%86%e5%91%98; bm=%e5%8a%9e%e5%85%ac%e5%ae%a4"
 
     ' Runs a test's body in the host's domain; a failure there comes back as its text.
     Public Shared Sub Run(ByVal body As Action)
+        Run(body, New Object() {})
+    End Sub
+
+    ' The same for a test that takes values: the body gets them in the host's domain.
+    Public Shared Sub Run(ByVal body As Action(Of String()), ParamArray ByVal args As String())
+        Run(body, New Object() {args})
+    End Sub
+
+    Private Shared Sub Run(ByVal body As [Delegate], ByVal args As Object())
         If Host Is Nothing Then
             Directory.CreateDirectory(Path.Combine(Root, "bin"))
             Directory.CreateDirectory(Path.Combine(Root, "uploadfile"))
@@ -35,16 +45,16 @@ Public Class Site
             Dim temp As String() = Host.TempFolders()
             AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() Array.ForEach(temp, Sub(d) If Directory.Exists(d) Then Directory.Delete(d, True))
         End If
-        Dim failure As String = Host.Invoke(body)
+        Dim failure As String = Host.Invoke(body, args)
         If failure IsNot Nothing Then Throw New Xunit.Sdk.XunitException(failure)
     End Sub
 
-    Public Function Invoke(ByVal body As Action) As String
+    Public Function Invoke(ByVal body As [Delegate], ByVal args As Object()) As String
         Try
-            body()
+            body.DynamicInvoke(args)
             Return Nothing
-        Catch ex As Exception
-            Return ex.ToString()
+        Catch ex As TargetInvocationException
+            Return ex.InnerException.ToString()
         End Try
     End Function
 
@@ -61,14 +71,23 @@ Public Class Site
                                 Optional ByVal body As Byte() = Nothing, Optional ByVal contentType As String = "application/x-www-form-urlencoded") As Page
         Dim context As New HttpContext(New Request(path, query, cookies, body, contentType))
         HttpContext.Current = context
-        SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", New SessionStateItemCollection(),
+        SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", Session,
             New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
         GetType(HttpContext).GetMethod("BeginTimeoutPossible", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(context, Nothing)
         Dim page As Page = CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), Page)
         page.EnableEventValidation = False
         GetType(Page).GetMethod("SetContext", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, {context})
         page.GetType().GetMethod("FrameworkInitialize", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, Nothing)
+        Raise(page.FindControl("form1"), "OnInit")
         Return page
+    End Function
+
+    ' A whole request for the page at path, through its life cycle; gives back what it sent.
+    Public Shared Function [Get](ByVal path As String, ByVal query As String) As Byte()
+        Dim page As Page = Open(path, query, "")
+        Act(Sub() CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), IHttpHandler).ProcessRequest(HttpContext.Current))
+        page.Response.Flush()
+        Return Sent().Bytes
     End Function
 
     ' Runs the code as a request would, stopping where Response.End or Response.Redirect stops the request.
@@ -87,14 +106,29 @@ Public Class Site
         Act(Sub() CType(control, IPostBackEventHandler).RaisePostBackEvent(""))
     End Sub
 
+    ' A drop-down's or check box's change, raised as a post back raises it.
+    Public Shared Sub Change(ByVal page As Page, ByVal id As String)
+        Act(Sub() CType(page.FindControl(id), IPostBackDataHandler).RaisePostDataChangedEvent())
+    End Sub
+
+    ' Runs a protected handler of the page or control, such as OnLoad or OnPreRender.
+    Public Shared Sub Raise(ByVal target As Control, ByVal name As String)
+        Act(Sub() target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {EventArgs.Empty}))
+    End Sub
+
     Public Shared Sub Click(ByVal page As Page, ByVal id As String)
         Click(page.FindControl(id))
     End Sub
 
-    Public Shared Sub Command(ByVal page As Page, ByVal grid As String, ByVal row As Integer, ByVal name As String)
-        Dim item As DataGridItem = CType(page.FindControl(grid), DataGrid).Items(row)
+    ' A grid row's Edit or Delete command, on the row whose key is given.
+    Public Shared Sub Command(ByVal page As Page, ByVal grid As String, ByVal key As Object, ByVal name As String)
+        Dim item As DataGridItem = CType(page.FindControl(grid), DataGrid).Items(Row(page, grid, key))
         Click(item.Cells(item.Cells.Count - If(name = "Edit", 2, 1)).Controls(0))
     End Sub
+
+    Public Shared Function Row(ByVal page As Page, ByVal grid As String, ByVal key As Object) As Integer
+        Return CType(page.FindControl(grid), DataGrid).DataKeys.Cast(Of Object).ToList().FindIndex(Function(k) k.ToString() = key.ToString())
+    End Function
 
     Public Shared Function Box(ByVal page As Page, ByVal id As String) As TextBox
         Return CType(page.FindControl(id), TextBox)
@@ -108,14 +142,32 @@ Public Class Site
 
     Public Shared Function Output(ByVal page As Page) As String
         page.Response.Flush()
-        Return CType(CType(HttpContext.Current, IServiceProvider).GetService(GetType(HttpWorkerRequest)), Request).Text
+        Return Sent().Text
     End Function
 
+    Private Shared Function Sent() As Request
+        Return CType(CType(HttpContext.Current, IServiceProvider).GetService(GetType(HttpWorkerRequest)), Request)
+    End Function
+
+    ' The database as the tests see it: a value, or the rows as text.
     Public Shared Function Query(ByVal sql As String) As Object
         Using conn As New SqliteConnection("Data Source=" & Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data", "gwyks.db")), cmd As New SqliteCommand(sql, conn)
             conn.Open()
             Return cmd.ExecuteScalar()
         End Using
+    End Function
+
+    Public Shared Function Table(ByVal sql As String) As List(Of String())
+        Dim rows As New List(Of String())
+        Using conn As New SqliteConnection("Data Source=" & Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data", "gwyks.db")), cmd As New SqliteCommand(sql, conn)
+            conn.Open()
+            Using reader = cmd.ExecuteReader()
+                While reader.Read()
+                    rows.Add(Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader(i).ToString()).ToArray())
+                End While
+            End Using
+        End Using
+        Return rows
     End Function
 
     Public Shared Function Upload(ByVal field As String, ByVal name As String, ByVal content As String) As Byte()

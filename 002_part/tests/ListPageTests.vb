@@ -1,0 +1,90 @@
+' The admin pages that keep a list: add, edit (the row's values back in the boxes), update and delete.
+Public Class ListPageTests
+    <Theory>
+    <InlineData("sysgl/anclass.aspx", "gd_anclass", "anclass", "anclassid", "classname", "TextBox2", "7", "TextBox3", "#", "TextBox4", "")>
+    <InlineData("sysgl/mglink.aspx", "gd_anclass", "jtlink", "id", "linkname", "TextBox2", "3", "TextBox3", "http://example.org/", "TextBox4", "")>
+    <InlineData("sysgl/xmtp.aspx", "gd_tp", "tp", "id", "xmname")>
+    Public Sub ListAddEditUpdateDelete(ByVal path As String, ByVal grid As String, ByVal table As String, ByVal key As String, ByVal column As String, ParamArray ByVal others As String())
+        Site.Run(Sub(a)
+                     Dim page = Site.Open(a(0))
+                     Site.Fill(page, a.Skip(5).ToArray())
+                     Site.Fill(page, "TextBox1", "")
+                     Site.Click(page, "Button2")
+                     Assert.Contains("不为空值", Site.Output(page))
+                     Site.Fill(page, "TextBox1", "名称甲")
+                     Site.Click(page, "Button2")
+                     Assert.Contains("增加成功", Site.Output(page))
+                     Dim id = Site.Query("select " & a(3) & " from " & a(2) & " where " & a(4) & "='名称甲'")
+                     Site.Fill(page, "TextBox1", "")
+                     Site.Command(page, a(1), id, "Edit")
+                     Assert.Equal("名称甲", Site.Box(page, "TextBox1").Text)
+                     Site.Fill(page, "TextBox1", "名称乙")
+                     Site.Click(page, "Button1")
+                     Assert.Contains("修改成功", Site.Output(page))
+                     Assert.Equal("名称乙", Site.Query("select " & a(4) & " from " & a(2) & " where " & a(3) & "=" & id))
+                     Site.Command(page, a(1), id, "Delete")
+                     Assert.Equal(0L, Site.Query("select count(*) from " & a(2) & " where " & a(3) & "=" & id))
+                 End Sub, {path, grid, table, key, column}.Concat(others).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NclassOfTheChosenClass()
+        Site.Run(Sub()
+                     Site.Query("insert into anclass(classname,anclassidorder,anweb,showorder) values ('专业设置',1,'#',0)")
+                     Dim page = Site.Open("sysgl/nclass.aspx")
+                     Dim list = CType(page.FindControl("dlist1"), DropDownList)
+                     Dim ids = Site.Table("select classname,anclassid from anclass order by anclassidorder")
+                     sysgl_nclass.nclass = ids.Select(Function(r) r(1)).ToArray()
+                     list.Items.AddRange(ids.Select(Function(r) New ListItem(r(0))).ToArray())
+                     list.SelectedIndex = Array.IndexOf(sysgl_nclass.nclass, Site.Query("select anclassid from anclass where classname='专业设置'").ToString())
+                     Site.Change(page, "dlist1")
+                     Assert.True(page.FindControl("Label6").Visible)
+                     Site.Fill(page, "TextBox1", "计算机", "TextBox2", "2", "TextBox3", "#")
+                     Site.Click(page, "Button2")
+                     Dim id = Site.Query("select nclassid from nclass where classname='计算机' and anclassid=" & sysgl_nclass.nclass(list.SelectedIndex))
+                     Assert.NotNull(id)
+                     Assert.False(page.FindControl("Label6").Visible)
+                     Site.Fill(page, "TextBox1", "", "TextBox2", "", "TextBox3", "")
+                     Site.Command(page, "gd_nclass", id, "Edit")
+                     Assert.Equal({"计算机", "2", "#"}, {Site.Box(page, "TextBox1").Text, Site.Box(page, "TextBox2").Text, Site.Box(page, "TextBox3").Text})
+                     Site.Fill(page, "TextBox2", "5")
+                     Site.Click(page, "Button1")
+                     Assert.Equal(5L, Site.Query("select nclassidorder from nclass where nclassid=" & id))
+                     Site.Command(page, "gd_nclass", id, "Delete")
+                     Assert.Equal(0L, Site.Query("select count(*) from nclass where nclassid=" & id))
+                 End Sub)
+    End Sub
+
+    ' Page_Load puts one radio button a group into php, as here.
+    Private Shared Sub AddGroups(ByVal page As Page)
+        Dim groups = Site.Table("select zbname from zbtype order by id")
+        For i As Integer = 0 To groups.Count - 1
+            page.FindControl("php").Controls.Add(New RadioButton With {.ID = "checkclass" & i, .Text = groups(i)(0), .GroupName = "butck1"})
+        Next
+        sysgl_mageuser.classnum = groups.Count
+    End Sub
+
+    <Fact>
+    Public Sub MageuserInAGroupWithAnEncodedPassword()
+        Site.Run(Sub()
+                     Dim page = Site.Open("sysgl/mageuser.aspx")
+                     AddGroups(page)
+                     CType(page.FindControl("checkclass0"), RadioButton).Checked = True
+                     Site.Fill(page, "TextBox1", "teacher", "TextBox2", "教务处", "TextBox3", "pass,1")
+                     Site.Click(page, "Button2")
+                     Assert.Contains("增加成功", Site.Output(page))
+                     Dim id = Site.Query("select id from SysAdmin where AdminName='teacher' and QuanXian='管理员' and AdminPass='" & opendb.repdyh(opendb.EDcode("pass,1", 2)) & "'")
+                     Assert.NotNull(id)
+                     Site.Fill(page, "TextBox1", "", "TextBox3", "")
+                     CType(page.FindControl("checkclass0"), RadioButton).Checked = False
+                     Site.Command(page, "gd_SysAdmin", id, "Edit")
+                     Assert.Equal({"teacher", "pass,1"}, {Site.Box(page, "TextBox1").Text, Site.Box(page, "TextBox3").Text})
+                     Assert.True(CType(page.FindControl("checkclass0"), RadioButton).Checked)
+                     Site.Fill(page, "TextBox3", "new'2")
+                     Site.Click(page, "Button1")
+                     Assert.Equal(opendb.repdyh(opendb.EDcode("new'2", 2)), Site.Query("select AdminPass from SysAdmin where id=" & id))
+                     Site.Command(page, "gd_SysAdmin", id, "Delete")
+                     Assert.Equal(0L, Site.Query("select count(*) from SysAdmin where id=" & id))
+                 End Sub)
+    End Sub
+End Class
