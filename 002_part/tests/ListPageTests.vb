@@ -87,4 +87,42 @@ Public Class ListPageTests
                      Assert.Equal(0L, Site.Query("select count(*) from SysAdmin where id=" & id))
                  End Sub)
     End Sub
+
+    ' Page_Load puts one check box a class into php, as here.
+    Private Shared Sub AddClasses(ByVal page As Page)
+        Dim classes = Site.Table("select classname from anclass order by anclassidorder")
+        For i As Integer = 0 To classes.Count - 1
+            page.FindControl("php").Controls.Add(New CheckBox With {.ID = "checkclass" & i, .Text = classes(i)(0)})
+        Next
+        sysgl_moditype.classnum = classes.Count
+    End Sub
+
+    <Fact>
+    Public Sub ModitypeSavesTheTickedPermissions()
+        Site.Run(Sub()
+                     Site.Query("insert into anclass(classname,anclassidorder,anweb,showorder) values ('德育园地',2,'#',0)")
+                     Dim page = Site.Open("sysgl/moditype.aspx")
+                     AddClasses(page)
+                     Dim box = Function(name As String) CType(page.FindControl(name), CheckBox)
+                     Dim classBox = box("checkclass" & Site.Table("select classname from anclass order by anclassidorder").FindIndex(Function(r) r(0) = "德育园地"))
+                     classBox.Checked = True
+                     box("CheckBox1").Checked = True
+                     box("CheckBox6").Checked = True
+                     Site.Fill(page, "TextBox1", "教师组")
+                     Site.Click(page, "Button2")
+                     Dim id = Site.Query("select id from zbtype where zbname='教师组'")
+                     Assert.Equal("德育园地,导航管理,信息管理,", Site.Query("select zbqx from zbtype where id=" & id))
+                     For Each b In {classBox, box("CheckBox1"), box("CheckBox6")}
+                         b.Checked = False
+                     Next
+                     box("CheckBox2").Checked = True
+                     Site.Command(page, "gd_zbtype", id, "Edit")
+                     Assert.Equal({True, True, True, False}, {classBox.Checked, box("CheckBox1").Checked, box("CheckBox6").Checked, box("CheckBox2").Checked})
+                     box("CheckBox8").Checked = True
+                     Site.Click(page, "Button1")
+                     Assert.Equal("德育园地,导航管理,信息管理,右栏管理,", Site.Query("select zbqx from zbtype where id=" & id))
+                     Site.Command(page, "gd_zbtype", id, "Delete")
+                     Assert.Equal(0L, Site.Query("select count(*) from zbtype where id=" & id))
+                 End Sub)
+    End Sub
 End Class

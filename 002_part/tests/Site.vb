@@ -76,6 +76,7 @@ Public Class Site
         GetType(HttpContext).GetMethod("BeginTimeoutPossible", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(context, Nothing)
         Dim page As Page = CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), Page)
         page.EnableEventValidation = False
+        GetType(Page).GetField("isPostBack", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(page, body IsNot Nothing)
         GetType(Page).GetMethod("SetContext", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, {context})
         page.GetType().GetMethod("FrameworkInitialize", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, Nothing)
         Raise(page.FindControl("form1"), "OnInit")
