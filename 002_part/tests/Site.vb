@@ -69,11 +69,7 @@ Public Class Site
     ' Builds the page at path from its markup for a request with these cookies (and a POST body if one is given).
     Public Shared Function Open(ByVal path As String, Optional ByVal query As String = "", Optional ByVal cookies As String = Admin,
                                 Optional ByVal body As Byte() = Nothing, Optional ByVal contentType As String = "application/x-www-form-urlencoded") As Page
-        Dim context As New HttpContext(New Request(path, query, cookies, body, contentType))
-        HttpContext.Current = context
-        SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", Session,
-            New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
-        GetType(HttpContext).GetMethod("BeginTimeoutPossible", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(context, Nothing)
+        Dim context As HttpContext = Begin(path, query, cookies, body, contentType)
         Dim page As Page = CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), Page)
         page.EnableEventValidation = False
         GetType(Page).GetField("isPostBack", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(page, body IsNot Nothing)
@@ -83,11 +79,21 @@ Public Class Site
         Return page
     End Function
 
-    ' A whole request for the page at path, through its life cycle; gives back what it sent.
+    ' The request's context, with the run's session, made the current one.
+    Private Shared Function Begin(ByVal path As String, ByVal query As String, ByVal cookies As String, ByVal body As Byte(), ByVal contentType As String) As HttpContext
+        Dim context As New HttpContext(New Request(path, query, cookies, body, contentType))
+        HttpContext.Current = context
+        SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", Session,
+            New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
+        GetType(HttpContext).GetMethod("BeginTimeoutPossible", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(context, Nothing)
+        Return context
+    End Function
+
+    ' A whole GET request for the page at path, through its life cycle; gives back what it sent.
     Public Shared Function [Get](ByVal path As String, ByVal query As String) As Byte()
-        Dim page As Page = Open(path, query, "")
-        Act(Sub() CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), IHttpHandler).ProcessRequest(HttpContext.Current))
-        page.Response.Flush()
+        Dim context As HttpContext = Begin(path, query, "", Nothing, Nothing)
+        Act(Sub() CType(BuildManager.CreateInstanceFromVirtualPath("~/" & path, GetType(Page)), IHttpHandler).ProcessRequest(context))
+        context.Response.Flush()
         Return Sent().Bytes
     End Function
 
