@@ -157,8 +157,14 @@ Public Class Site
     End Function
 
     ' The database as the tests see it: a value, or the rows as text.
+    Private Shared ReadOnly Property Database As String
+        Get
+            Return "Data Source=" & Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data", "gwyks.db")
+        End Get
+    End Property
+
     Public Shared Function Query(ByVal sql As String) As Object
-        Using conn As New SqliteConnection("Data Source=" & Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data", "gwyks.db")), cmd As New SqliteCommand(sql, conn)
+        Using conn As New SqliteConnection(Database), cmd As New SqliteCommand(sql, conn)
             conn.Open()
             Return cmd.ExecuteScalar()
         End Using
@@ -166,7 +172,7 @@ Public Class Site
 
     Public Shared Function Table(ByVal sql As String) As List(Of String())
         Dim rows As New List(Of String())
-        Using conn As New SqliteConnection("Data Source=" & Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data", "gwyks.db")), cmd As New SqliteCommand(sql, conn)
+        Using conn As New SqliteConnection(Database), cmd As New SqliteCommand(sql, conn)
             conn.Open()
             Using reader = cmd.ExecuteReader()
                 While reader.Read()
