@@ -6,7 +6,8 @@ Imports System.Configuration
 Public Class opendb
     Public Shared bottinfo As String
     Public Shared okschoolname As String
-    Public Shared Conn As OleDbConnection
+    ' Each request's thread has its own connection, so one request's Open or endconn leaves another's alone.
+    <ThreadStatic()> Public Shared Conn As OleDbConnection
     Public Shared infox(57) As String
     Public Shared Function Open(ByVal p_DataBase As String) As Boolean
         '建立打开数据库连接设置默认值
@@ -62,6 +63,7 @@ Public Class opendb
             myadapter.Dispose()
             getexcelds = gelu
         Catch
+            conn.Dispose()
             getexcelds = Nothing
         End Try
     End Function
@@ -112,6 +114,9 @@ Public Class opendb
             End If
         Catch
             findrs = False
+        Finally
+            rs.Close()
+            MyCommand.Dispose()
         End Try
 
     End Function
@@ -338,7 +343,7 @@ Public Class opendb
             If irs.Read() Then
                 If IsDBNull(irs.Item("QuanXian")) = False Then
                     Dim qxstr As String = outqx(irs.Item("QuanXian"))
-                    If InStr(qxstr, temp, CompareMethod.Text) > 0 Then
+                    If InStr("," & qxstr, "," & temp & ",", CompareMethod.Text) > 0 Then
                         qxok = 1
                     Else
                         qxok = 0

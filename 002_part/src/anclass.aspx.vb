@@ -6,7 +6,15 @@ Imports System.Web.UI.WebControls
 Partial Public Class anclass
 
     Inherits System.Web.UI.Page
-    Public Shared okid As String
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property okid As String
+        Get
+            Return ViewState("okid")
+        End Get
+        Set(ByVal value As String)
+            ViewState("okid") = value
+        End Set
+    End Property
 
     Public Sub mypage(ByVal sender As Object, ByVal e As DataGridPageChangedEventArgs)
         gd_anclass.CurrentPageIndex = e.NewPageIndex
@@ -31,6 +39,7 @@ Partial Public Class anclass
 
         opendb.endconn()
 
+        If gd_anclass.CurrentPageIndex * gd_anclass.PageSize >= ds.Tables("anclass").Rows.Count Then gd_anclass.CurrentPageIndex = Math.Max(ds.Tables("anclass").Rows.Count - 1, 0) \ gd_anclass.PageSize
         gd_anclass.DataSource = ds.Tables("anclass").DefaultView
         gd_anclass.DataBind()
         ds.Dispose()
@@ -99,10 +108,6 @@ Partial Public Class anclass
             Exit Sub
         End If
 
-        If Page.IsPostBack = True Then
-            Exit Sub
-        End If
-
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
@@ -115,6 +120,10 @@ Partial Public Class anclass
             Exit Sub
         End If
         opendb.endconn()
+
+        If Page.IsPostBack = True Then
+            Exit Sub
+        End If
 
         data_show("select * from anclass order by anclassidorder")
     End Sub

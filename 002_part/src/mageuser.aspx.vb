@@ -5,8 +5,16 @@ Imports System.Web.UI.WebControls
 Partial Class sysgl_mageuser
     Inherits System.Web.UI.Page
 
-    Public Shared okid As String
-    Public Shared classnum As Integer
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property okid As String
+        Get
+            Return ViewState("okid")
+        End Get
+        Set(ByVal value As String)
+            ViewState("okid") = value
+        End Set
+    End Property
+    Public classnum As Integer
 
     Public Sub mypage(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
         gd_SysAdmin.CurrentPageIndex = e.NewPageIndex
@@ -24,6 +32,7 @@ Partial Class sysgl_mageuser
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Else
                 opendb.endconn()
+                If gd_SysAdmin.CurrentPageIndex * gd_SysAdmin.PageSize >= myds.Tables("SysAdmin").Rows.Count Then gd_SysAdmin.CurrentPageIndex = Math.Max(myds.Tables("SysAdmin").Rows.Count - 1, 0) \ gd_SysAdmin.PageSize
                 gd_SysAdmin.DataSource = myds.Tables("SysAdmin").DefaultView
                 gd_SysAdmin.DataBind()
                 myds.Dispose()
@@ -70,7 +79,7 @@ Partial Class sysgl_mageuser
                     Dim i As Integer
                     For i = 0 To classnum - 1
                         chck = CType(php.FindControl("checkclass" & i.ToString), CheckBox)
-                        If InStr(admi, chck.Text, CompareMethod.Text) > 0 Then
+                        If StrComp(admi, chck.Text, CompareMethod.Text) = 0 Then
                             chck.Checked = True
                         Else
                             chck.Checked = False

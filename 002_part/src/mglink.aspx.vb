@@ -5,7 +5,15 @@ Imports System.Web.UI.WebControls
 Partial Class sysgl_mglink
     Inherits System.Web.UI.Page
 
-    Public Shared okid As String
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property okid As String
+        Get
+            Return ViewState("okid")
+        End Get
+        Set(ByVal value As String)
+            ViewState("okid") = value
+        End Set
+    End Property
 
     Public Sub mypage(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
         gd_anclass.CurrentPageIndex = e.NewPageIndex
@@ -23,6 +31,7 @@ Partial Class sysgl_mglink
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Else
                 opendb.endconn()
+                If gd_anclass.CurrentPageIndex * gd_anclass.PageSize >= myds.Tables("jtlink").Rows.Count Then gd_anclass.CurrentPageIndex = Math.Max(myds.Tables("jtlink").Rows.Count - 1, 0) \ gd_anclass.PageSize
                 gd_anclass.DataSource = myds.Tables("jtlink").DefaultView
                 gd_anclass.DataBind()
                 myds.Dispose()

@@ -11,7 +11,7 @@ Public Class sysgl_bottinfo
     Protected WithEvents Button1 As Global.System.Web.UI.WebControls.Button
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
-    Public Shared tile1 As String
+    Public tile1 As String
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         If opendb.Open("gwyks") = False Then
@@ -86,9 +86,6 @@ Public Class sysgl_bottinfo
             Response.End()
         End If
         If Request.Cookies("lguser") IsNot Nothing AndAlso HttpUtility.UrlDecode(Request.Cookies("lguser").Value) <> "" Then
-            If IsPostBack = True Then
-                Exit Sub
-            End If
             If opendb.Open("gwyks") = False Then
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub
@@ -99,6 +96,9 @@ Public Class sysgl_bottinfo
                 Response.End()
             End If
             opendb.endconn()
+            If IsPostBack = True Then
+                Exit Sub
+            End If
             Dim myoleDbCommand As OleDbCommand
             Dim myReader As OleDbDataReader
             Dim sqlstr As String = ""
@@ -139,8 +139,8 @@ Public Class sysgl_bottinfo
 
             myoleDbCommand = New OleDbCommand(sqlstr, opendb.Conn)
             myoleDbCommand.CommandTimeout = 120
-            myReader = myoleDbCommand.ExecuteReader()
             Try
+                myReader = myoleDbCommand.ExecuteReader()
 
                 If myReader.Read = True Then
                     Dim xx As String = opendb.cutsql(Request.QueryString("ID"))
@@ -193,7 +193,7 @@ Public Class sysgl_bottinfo
                 End If
 
             Finally
-                myReader.Close()
+                If myReader IsNot Nothing Then myReader.Close()
                 myReader = Nothing
                 myoleDbCommand.Dispose()
                 myoleDbCommand = Nothing

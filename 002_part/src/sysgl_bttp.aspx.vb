@@ -47,8 +47,9 @@ Public Class sysgl_bttp
             Dim sqlstring As String = "select xmname,xmsum from tp where id=1"
             Dim cmd1 As New OleDbCommand(sqlstring, Conn)
             cmd1.CommandTimeout = 120
-            Dim odr As OleDbDataReader = cmd1.ExecuteReader
+            Dim odr As OleDbDataReader = Nothing
             Try
+                odr = cmd1.ExecuteReader
                 If odr.Read() Then
                     If IsDBNull(odr.Item("xmname")) = False Then TextBox1.Text = odr.Item("xmname")
                     If IsDBNull(odr.Item("xmsum")) = False Then
@@ -64,7 +65,7 @@ Public Class sysgl_bttp
                     End If
                 End If
             Finally
-                odr.Close()
+                If odr IsNot Nothing Then odr.Close()
                 odr = Nothing
                 cmd1.Dispose()
                 cmd1 = Nothing

@@ -33,6 +33,7 @@ Partial Public Class sysgl_del_info
         opendb.endconn()
         Dim zs As Integer
         zs = da1.Tables("Product").Rows.Count
+        If Me.del_info.CurrentPageIndex * Me.del_info.PageSize >= zs Then Me.del_info.CurrentPageIndex = Math.Max(zs - 1, 0) \ Me.del_info.PageSize
         Me.del_info.DataSource = da1.Tables("Product").DefaultView
         Me.del_info.DataBind()
         da1.Dispose()
@@ -66,22 +67,22 @@ Partial Public Class sysgl_del_info
             Response.End()
         End If
 
-        Dim ldtuser As String
-        ldtuser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+        Dim ldtuser As String = ""
+        If Request.Cookies("lguser") IsNot Nothing Then ldtuser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
 
         If ldtuser <> "" Then
-            If Not Page.IsPostBack Then
-                If opendb.Open("gwyks") = False Then
-                    Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
-                    Exit Sub
-                End If
-                If opendb.qxok(HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "信息管理") = False Then
-                    opendb.endconn()
-                    Response.Write("<script>alert('权限不足！');</script>")
-                    Response.End()
-                End If
+            If opendb.Open("gwyks") = False Then
+                Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
+                Exit Sub
+            End If
+            If opendb.qxok(HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "信息管理") = False Then
                 opendb.endconn()
+                Response.Write("<script>alert('权限不足！');</script>")
+                Response.End()
+            End If
+            opendb.endconn()
 
+            If Not Page.IsPostBack Then
                 If HttpUtility.UrlDecode(Request.Cookies("QuanXian").Value) <> "管理员" Then
                     data_show("select ProductID,ProductName,ChangeDate from Product where infofrom='" & Replace(HttpUtility.UrlDecode(Request.Cookies("bm").Value), "'", "''") & "' order by ProductID desc")
                 Else

@@ -5,29 +5,44 @@ Imports System.Web.UI.HtmlControls
 
 Partial Class sysgl_info
     Inherits System.Web.UI.Page
-    Public Shared nclass() As String
-    Public Shared anclass() As String
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property nclass As String()
+        Get
+            Return ViewState("nclass")
+        End Get
+        Set(ByVal value As String())
+            ViewState("nclass") = value
+        End Set
+    End Property
+    Public Property anclass As String()
+        Get
+            Return ViewState("anclass")
+        End Get
+        Set(ByVal value As String())
+            ViewState("anclass") = value
+        End Set
+    End Property
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not outsn() Then
             Response.Write("请联系开发商：www.belritor.example")
             Response.End()
         End If
-        If System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value) = "" Then
+        If Request.Cookies("lguser") Is Nothing OrElse System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value) = "" Then
             Response.Redirect("../xy_login.aspx")
             Exit Sub
         End If
-        If Not Me.Page.IsPostBack Then
-            If Not Open("gwyks") Then
-            Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
-                Exit Sub
-            End If
-            If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "信息管理") = 0 Then
-                endconn()
-                Response.Write("<script>alert('权限不足！');</script>")
-                Response.End()
-                Exit Sub
-            End If
+        If Not Open("gwyks") Then
+        Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
+            Exit Sub
+        End If
+        If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "信息管理") = 0 Then
             endconn()
+            Response.Write("<script>alert('权限不足！');</script>")
+            Response.End()
+            Exit Sub
+        End If
+        endconn()
+        If Not Me.Page.IsPostBack Then
             If Not Open("gwyks") Then
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub
@@ -98,6 +113,7 @@ Partial Class sysgl_info
         Return nn
     End Function
     Protected Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
+        If dList1.SelectedIndex < 0 Then Response.Write("<script>alert('权限不足！');</script>") : Exit Sub
         If Not Open("gwyks") Then
         Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
@@ -188,12 +204,12 @@ Partial Class sysgl_info
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
             Exit Sub
         End If
-        sta = Split(UploadFile1.PostedFile.FileName, "\")
+        sta = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
         svName = sta(sta.Length - 1)
-        flName = LCase(UploadFile1.PostedFile.FileName.Substring(UploadFile1.PostedFile.FileName.LastIndexOf(".")))
+        flName = LCase(IO.Path.GetExtension(svName))
         str = ".flv"
         fpath = ""
-        If InStr(str, flName, CompareMethod.Text) > 0 Then
+        If flName = str Then
             UploadFile1.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" & svName)
             TextBox11.Text = "uploadfile\" & svName
             fpath = "uploadfile/" & svName

@@ -2,7 +2,7 @@ Imports System.Data.OleDb
 
 Partial Class sysgl_menu
     Inherits System.Web.UI.Page
-    Public Shared tempo, anclassi(2), anclass(6, 30) As String
+    Public tempo, anclassi(2), anclass(6, 30) As String
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         If opendb.Open("gwyks") = False Then
@@ -17,7 +17,7 @@ Partial Class sysgl_menu
 
    
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        If HttpUtility.UrlDecode(Request.Cookies("lguser").Value) <> "" AndAlso Me.Page.IsPostBack = False Then
+        If Request.Cookies("lguser") IsNot Nothing AndAlso HttpUtility.UrlDecode(Request.Cookies("lguser").Value) <> "" Then
             If opendb.outsn = False Then Response.Write("请联系开发商：www.software-vendor.example") : Response.End()
             If opendb.Open("gwyks") = False Then
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
@@ -30,10 +30,12 @@ Partial Class sysgl_menu
                     opendb.endconn()
                 End If
             End If
+        Else
+            Response.Redirect("../xy_login.aspx")
         End If
     End Sub
 
-    Public Shared Sub outmenu()
+    Public Sub outmenu()
         Dim sqlstr As String
         sqlstr = "select * from anclass where classname<>'特殊内容' order by anclassidorder"
         Dim anclass_cmd As OleDbCommand = New OleDbCommand(sqlstr, opendb.Conn)
@@ -44,6 +46,7 @@ Partial Class sysgl_menu
             anclass(0, 0) = "" : anclass(0, 1) = "" : anclass(0, 2) = ""
             tempo = ""
             Do While anclass_read.Read()
+                If j > UBound(anclass, 2) Then ReDim Preserve anclass(6, j)
                 anclass(1, j) = CType(anclass_read("anclassid"), String)
                 anclass(2, j) = CType(anclass_read("classname"), String)
                 anclass(3, j) = CType(anclass_read("anweb"), String)
@@ -68,7 +71,7 @@ Partial Class sysgl_menu
         End Try
     End Sub
 
-    Public Shared Sub outnclass(ByVal temp As String, ByVal i As Integer)
+    Public Sub outnclass(ByVal temp As String, ByVal i As Integer)
         anclass(4, i) = "" : anclass(5, i) = ""
         Dim sqlstr As String
         sqlstr = "select * from nclass where anclassid=? order by nclassidorder"

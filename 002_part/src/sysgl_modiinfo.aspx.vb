@@ -27,8 +27,23 @@ Public Class sysgl_modiinfo
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
     '共用变量
-    Public Shared nclass As String()
-    Public Shared anclass As String()
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property nclass As String()
+        Get
+            Return ViewState("nclass")
+        End Get
+        Set(ByVal value As String())
+            ViewState("nclass") = value
+        End Set
+    End Property
+    Public Property anclass As String()
+        Get
+            Return ViewState("anclass")
+        End Get
+        Set(ByVal value As String())
+            ViewState("anclass") = value
+        End Set
+    End Property
     '代码关联
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim sqlstr, temp1 As String
@@ -46,18 +61,18 @@ Public Class sysgl_modiinfo
         If Request.Cookies("lguser") Is Nothing OrElse System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value) = "" Then  ''未登陆返回登陆界面
             Response.Redirect("../xy_login.aspx")
         Else '判断权限
-            If Not Me.Page.IsPostBack Then
-                If opendb.Open("gwyks") = False Then
-                    Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
-                    Exit Sub
+            If opendb.Open("gwyks") = False Then
+                Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
+                Exit Sub
+            Else
+                temp1 = "信息管理"  ''此处填写相应栏目名称
+                If opendb.qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), temp1) = 0 Then
+                    opendb.endconn()
+                    Response.Write("<script>alert('权限不足！');</script>")
+                    Response.End()
                 Else
-                    temp1 = "信息管理"  ''此处填写相应栏目名称
-                    If opendb.qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), temp1) = 0 Then
-                        opendb.endconn()
-                        Response.Write("<script>alert('权限不足！');</script>")
-                        Response.End()
-                    Else
-                        opendb.endconn()
+                    opendb.endconn()
+                    If Not Me.Page.IsPostBack Then
                         If opendb.Open("gwyks") = False Then
                             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                             Exit Sub
@@ -204,6 +219,7 @@ Public Class sysgl_modiinfo
 
     Protected Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim sp_1, sp_2, sp_3, sp_4 As String
+        If dList1.SelectedIndex < 0 Then Response.Write("<script>alert('权限不足！');</script>") : Exit Sub
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
@@ -253,10 +269,10 @@ Public Class sysgl_modiinfo
         If UploadFile1.PostedFile.ContentLength = 0 Then '上传是否成功
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
         Else
-            strarry = Split(UploadFile1.PostedFile.FileName, "\")
+            strarry = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
             FileName = strarry(strarry.Length - 1)
             '取扩展名
-            fileExt = LCase(UploadFile1.PostedFile.FileName.Substring(UploadFile1.PostedFile.FileName.LastIndexOf(".")))
+            fileExt = LCase(IO.Path.GetExtension(FileName))
             filetype = ".flv"
             FilePath = "" ''相对文件地址
             If String.Compare(fileExt, filetype, StringComparison.OrdinalIgnoreCase) = 0 Then

@@ -22,8 +22,16 @@ Public Class sysgl_moditype
     Protected WithEvents form1 As System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents MyDataGrid As System.Web.UI.WebControls.DataGrid
 
-    Public Shared okid As String
-    Public Shared classnum As Integer
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property okid As String
+        Get
+            Return ViewState("okid")
+        End Get
+        Set(ByVal value As String)
+            ViewState("okid") = value
+        End Set
+    End Property
+    Public classnum As Integer
     Public Sub mypage(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
         gd_zbtype.CurrentPageIndex = e.NewPageIndex
         gd_zbtype.EditItemIndex = -1
@@ -42,6 +50,7 @@ Public Class sysgl_moditype
             Exit Sub
         End If
         opendb.endconn()
+        If gd_zbtype.CurrentPageIndex * gd_zbtype.PageSize >= dspage.Tables("zbtype").Rows.Count Then gd_zbtype.CurrentPageIndex = Math.Max(dspage.Tables("zbtype").Rows.Count - 1, 0) \ gd_zbtype.PageSize
         gd_zbtype.DataSource = dspage.Tables("zbtype").DefaultView
         gd_zbtype.DataBind()
         dspage.Dispose()
@@ -85,7 +94,7 @@ Public Class sysgl_moditype
             zbqx = dspage.Tables("zbtype").Rows(0).Item("zbqx")
             For i = 0 To classnum - 1
                 box = CType(php.FindControl("checkclass" + i.ToString), CheckBox)
-                If InStr(zbqx, box.Text, CompareMethod.Text) > 0 Then
+                If InStr("," & zbqx, "," & box.Text & ",", CompareMethod.Text) > 0 Then
                     box.Checked = True
                 Else
                     box.Checked = False
@@ -97,42 +106,42 @@ Public Class sysgl_moditype
         End If
         dspage.Dispose()
         dspage = Nothing
-        If InStr(zbqx, CheckBox1.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox1.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox1.Checked = True
         Else
             CheckBox1.Checked = False
         End If
-        If InStr(zbqx, CheckBox2.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox2.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox2.Checked = True
         Else
             CheckBox2.Checked = False
         End If
-        If InStr(zbqx, CheckBox3.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox3.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox3.Checked = True
         Else
             CheckBox3.Checked = False
         End If
-        If InStr(zbqx, CheckBox4.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox4.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox4.Checked = True
         Else
             CheckBox4.Checked = False
         End If
-        If InStr(zbqx, CheckBox5.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox5.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox5.Checked = True
         Else
             CheckBox5.Checked = False
         End If
-        If InStr(zbqx, CheckBox6.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox6.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox6.Checked = True
         Else
             CheckBox6.Checked = False
         End If
-        If InStr(zbqx, CheckBox7.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox7.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox7.Checked = True
         Else
             CheckBox7.Checked = False
         End If
-        If InStr(zbqx, CheckBox8.Text, CompareMethod.Text) > 0 Then
+        If InStr("," & zbqx, "," & CheckBox8.Text & ",", CompareMethod.Text) > 0 Then
             CheckBox8.Checked = True
         Else
             CheckBox8.Checked = False
@@ -144,9 +153,9 @@ Public Class sysgl_moditype
             Response.Write("请联系开发商：www.vendor.example")
             Response.End()
         End If
-        Dim bjbh As String
+        Dim bjbh As String = ""
 
-        bjbh = System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+        If Request.Cookies("lguser") IsNot Nothing Then bjbh = System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
         If bjbh <> "" Then
             Dim sqlstr As String
             Dim command As System.Data.OleDb.OleDbCommand

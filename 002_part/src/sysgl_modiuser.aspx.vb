@@ -19,7 +19,7 @@ Partial Class sysgl_modiuser
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
 
-        If Trim(TextBox1.Text) = "" Or Trim(TextBox1.Text) <> HttpUtility.UrlDecode(Request.Cookies("lgpass").Value) Then
+        If Trim(TextBox1.Text) = "" OrElse Not oldpassok(Trim(TextBox1.Text)) Then
             Response.Write("<script>alert('旧密码不能为空或有误！');</script>")
             TextBox1.Focus()
             Exit Sub
@@ -42,9 +42,23 @@ Partial Class sysgl_modiuser
             Exit Sub
         End If
 
-        opendb.Exec_Comm("update  SysAdmin  set AdminPass='" + opendb.repdyh(opendb.EDcode(Trim(TextBox2.Text), 2)) + "' where AdminName='" + Replace(HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "'", "''") + "'")
+        If opendb.Exec_Comm("update  SysAdmin  set AdminPass='" + opendb.repdyh(opendb.EDcode(Trim(TextBox2.Text), 2)) + "' where AdminName='" + Replace(HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "'", "''") + "'") Then
+            Response.Write("<script>alert('修改成功！');</script>")
+        Else
+            Response.Write("<script>alert('修改失败！');</script>")
+        End If
         opendb.endconn()
-
-        Response.Write("<script>alert('修改成功！');</script>")
     End Sub
+
+    ' Whether temp is the logged-in user's password as SysAdmin holds it.
+    Private Function oldpassok(ByVal temp As String) As Boolean
+        If opendb.Open("gwyks") = False Then Return False
+        Dim cmd As New System.Data.OleDb.OleDbCommand("select AdminPass from SysAdmin where AdminName=? and AdminPass=?", opendb.Conn)
+        cmd.Parameters.AddWithValue("?", HttpUtility.UrlDecode(Request.Cookies("lguser").Value))
+        cmd.Parameters.AddWithValue("?", opendb.repdyh(opendb.EDcode(temp, 2)))
+        Dim rd As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader()
+        oldpassok = rd.Read()
+        rd.Close()
+        opendb.endconn()
+    End Function
 End Class

@@ -4,8 +4,23 @@ Imports System.Web.UI.WebControls
 
 Partial Public Class sysgl_nclass
     Inherits System.Web.UI.Page
-    Public Shared nclass() As String
-    Public Shared okid As String
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property nclass As String()
+        Get
+            Return ViewState("nclass")
+        End Get
+        Set(ByVal value As String())
+            ViewState("nclass") = value
+        End Set
+    End Property
+    Public Property okid As String
+        Get
+            Return ViewState("okid")
+        End Get
+        Set(ByVal value As String)
+            ViewState("okid") = value
+        End Set
+    End Property
 
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If opendb.outsn() = False Then
@@ -13,22 +28,22 @@ Partial Public Class sysgl_nclass
             Response.End()
         End If
 
-        Dim ldtuser As String
-        ldtuser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+        Dim ldtuser As String = ""
+        If Request.Cookies("lguser") IsNot Nothing Then ldtuser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
 
         If ldtuser <> "" Then
-            If Not Page.IsPostBack Then
-                If opendb.Open("gwyks") = False Then
-                    Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
-                    Exit Sub
-                End If
-                If opendb.qxok(HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "导航管理") = False Then
-                    opendb.endconn()
-                    Response.Write("<script>alert('权限不足！');</script>")
-                    Response.End()
-                End If
+            If opendb.Open("gwyks") = False Then
+                Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
+                Exit Sub
+            End If
+            If opendb.qxok(HttpUtility.UrlDecode(Request.Cookies("lguser").Value), "导航管理") = False Then
                 opendb.endconn()
+                Response.Write("<script>alert('权限不足！');</script>")
+                Response.End()
+            End If
+            opendb.endconn()
 
+            If Not Page.IsPostBack Then
                 If opendb.Open("gwyks") = False Then
                     Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                     Exit Sub
@@ -79,6 +94,7 @@ Partial Public Class sysgl_nclass
         If da1.Tables("nclass").Rows.Count > 0 Then
             Me.Label6.Visible = False
             Me.gd_nclass.Visible = True
+            If Me.gd_nclass.CurrentPageIndex * Me.gd_nclass.PageSize >= da1.Tables("nclass").Rows.Count Then Me.gd_nclass.CurrentPageIndex = Math.Max(da1.Tables("nclass").Rows.Count - 1, 0) \ Me.gd_nclass.PageSize
             Me.gd_nclass.DataSource = da1.Tables("nclass").DefaultView
             Me.gd_nclass.DataBind()
         Else
@@ -93,7 +109,7 @@ Partial Public Class sysgl_nclass
     Public Sub mypage(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
         Me.gd_nclass.CurrentPageIndex = e.NewPageIndex
         Me.gd_nclass.EditItemIndex = -1
-        data_show("select * from nclass order by nclassidorder")
+        data_show("select nclassid,classname,nclassidorder,nweb from nclass where anclassid=" & nclass(dlist1.SelectedIndex) & " order by nclassidorder")
     End Sub
 
     Public Sub gd_dele(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)

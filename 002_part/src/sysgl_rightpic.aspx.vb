@@ -10,11 +10,11 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(UploadFile1.PostedFile.FileName, "\")
+        Dim Head As String() = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
         filename = Head(Head.Length - 1)
-        FileExt = LCase(UploadFile1.PostedFile.FileName.Substring(UploadFile1.PostedFile.FileName.LastIndexOf(".")))
+        FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
-        If InStr(allowExt, FileExt, CompareMethod.Text) <= 0 Then
+        If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
             Response.Write("<script>alert('" & FileExt & " 类型的文件不能提交！');</script>")
             Return
         End If
@@ -33,11 +33,11 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(UploadFile2.PostedFile.FileName, "\")
+        Dim Head As String() = Split(Replace(UploadFile2.PostedFile.FileName, "/", "\"), "\")
         filename = Head(Head.Length - 1)
-        FileExt = LCase(UploadFile2.PostedFile.FileName.Substring(UploadFile2.PostedFile.FileName.LastIndexOf(".")))
+        FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
-        If InStr(allowExt, FileExt, CompareMethod.Text) <= 0 Then
+        If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
             Response.Write("<script>alert('" & FileExt & " 类型的文件不能提交！');</script>")
             Return
         End If
@@ -56,11 +56,11 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(UploadFile3.PostedFile.FileName, "\")
+        Dim Head As String() = Split(Replace(UploadFile3.PostedFile.FileName, "/", "\"), "\")
         filename = Head(Head.Length - 1)
-        FileExt = LCase(UploadFile3.PostedFile.FileName.Substring(UploadFile3.PostedFile.FileName.LastIndexOf(".")))
+        FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
-        If InStr(allowExt, FileExt, CompareMethod.Text) <= 0 Then
+        If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
             Response.Write("<script>alert('" & FileExt & " 类型的文件不能提交！');</script>")
             Return
         End If
@@ -79,11 +79,11 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(UploadFile4.PostedFile.FileName, "\")
+        Dim Head As String() = Split(Replace(UploadFile4.PostedFile.FileName, "/", "\"), "\")
         filename = Head(Head.Length - 1)
-        FileExt = LCase(UploadFile4.PostedFile.FileName.Substring(UploadFile4.PostedFile.FileName.LastIndexOf(".")))
+        FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
-        If InStr(allowExt, FileExt, CompareMethod.Text) <= 0 Then
+        If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
             Response.Write("<script>alert('" & FileExt & " 类型的文件不能提交！');</script>")
             Return
         End If
@@ -102,11 +102,11 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(UploadFile5.PostedFile.FileName, "\")
+        Dim Head As String() = Split(Replace(UploadFile5.PostedFile.FileName, "/", "\"), "\")
         filename = Head(Head.Length - 1)
-        FileExt = LCase(UploadFile5.PostedFile.FileName.Substring(UploadFile5.PostedFile.FileName.LastIndexOf(".")))
+        FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
-        If InStr(allowExt, FileExt, CompareMethod.Text) <= 0 Then
+        If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
             Response.Write("<script>alert('" & FileExt & " 类型的文件不能提交！');</script>")
             Return
         End If

@@ -29,12 +29,12 @@ Public Class sysgl_rightwav
             Exit Sub
         Else
             Dim fildArry() As String
-            fildArry = Split(UploadFile1.PostedFile.FileName, "\")
+            fildArry = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
             filename = fildArry(fildArry.Length - 1)
 
-            fileExt = LCase(UploadFile1.PostedFile.FileName.Substring(UploadFile1.PostedFile.FileName.LastIndexOf(".")))
+            fileExt = LCase(IO.Path.GetExtension(filename))
             fe = ".flv"
-            If InStr(fe, fileExt, CompareMethod.Text) > 0 Then
+            If fileExt = fe Then
                 UploadFile1.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox11.Text = "uploadfile\" + filename
                 TextBox11.Focus()
@@ -52,12 +52,12 @@ Public Class sysgl_rightwav
             Exit Sub
         Else
             Dim fildArry() As String
-            fildArry = Split(UploadFile2.PostedFile.FileName, "\")
+            fildArry = Split(Replace(UploadFile2.PostedFile.FileName, "/", "\"), "\")
             filename = fildArry(fildArry.Length - 1)
 
-            fileExt = LCase(UploadFile2.PostedFile.FileName.Substring(UploadFile2.PostedFile.FileName.LastIndexOf(".")))
+            fileExt = LCase(IO.Path.GetExtension(filename))
             fe = ".flv"
-            If InStr(fe, fileExt, CompareMethod.Text) > 0 Then
+            If fileExt = fe Then
                 UploadFile2.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox12.Text = "uploadfile\" + filename
                 TextBox12.Focus()
@@ -75,12 +75,12 @@ Public Class sysgl_rightwav
             Exit Sub
         Else
             Dim fildArry() As String
-            fildArry = Split(UploadFile3.PostedFile.FileName, "\")
+            fildArry = Split(Replace(UploadFile3.PostedFile.FileName, "/", "\"), "\")
             filename = fildArry(fildArry.Length - 1)
 
-            fileExt = LCase(UploadFile3.PostedFile.FileName.Substring(UploadFile3.PostedFile.FileName.LastIndexOf(".")))
+            fileExt = LCase(IO.Path.GetExtension(filename))
             fe = ".flv"
-            If InStr(fe, fileExt, CompareMethod.Text) > 0 Then
+            If fileExt = fe Then
                 UploadFile3.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox13.Text = "uploadfile\" + filename
                 TextBox13.Focus()
@@ -98,12 +98,12 @@ Public Class sysgl_rightwav
             Exit Sub
         Else
             Dim fildArry() As String
-            fildArry = Split(UploadFile4.PostedFile.FileName, "\")
+            fildArry = Split(Replace(UploadFile4.PostedFile.FileName, "/", "\"), "\")
             filename = fildArry(fildArry.Length - 1)
 
-            fileExt = LCase(UploadFile4.PostedFile.FileName.Substring(UploadFile4.PostedFile.FileName.LastIndexOf(".")))
+            fileExt = LCase(IO.Path.GetExtension(filename))
             fe = ".flv"
-            If InStr(fe, fileExt, CompareMethod.Text) > 0 Then
+            If fileExt = fe Then
                 UploadFile4.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox14.Text = "uploadfile\" + filename
                 TextBox14.Focus()
@@ -169,8 +169,8 @@ Public Class sysgl_rightwav
         sqlstring = "select rightwav1,rightwav2,rightwav3,rightwav4 from baseinfo"
         cmd1 = New OleDbCommand(sqlstring, opendb.Conn)
         cmd1.CommandTimeout = 120
-        odr = cmd1.ExecuteReader()
         Try
+            odr = cmd1.ExecuteReader()
             TextBox11.Text = ""
             TextBox12.Text = ""
             TextBox13.Text = ""
@@ -190,7 +190,7 @@ Public Class sysgl_rightwav
                 End If
             End If
         Finally
-            odr.Close()
+            If odr IsNot Nothing Then odr.Close()
             odr = Nothing
             cmd1.Dispose()
             cmd1 = Nothing

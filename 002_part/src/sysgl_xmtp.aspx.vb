@@ -12,17 +12,21 @@ Public Class sysgl_xmtp
     Protected WithEvents Button2 As Global.System.Web.UI.WebControls.Button
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
-    Public Shared okid As String
+    ' Kept in the page's view state: each user's page has its own, not one for all requests.
+    Public Property okid As String
+        Get
+            Return ViewState("okid")
+        End Get
+        Set(ByVal value As String)
+            ViewState("okid") = value
+        End Set
+    End Property
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If opendb.outsn() = False Then
             Response.Write("请联系开发商：www.vendor.example")
             Response.End()
         End If
         If Request.Cookies("lguser") IsNot Nothing AndAlso HttpUtility.UrlDecode(Request.Cookies("lguser").Value) <> "" Then
-            If IsPostBack = True Then
-                Exit Sub
-            End If
-
             If opendb.Open("gwyks") = False Then
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub
@@ -33,6 +37,10 @@ Public Class sysgl_xmtp
                 Response.End()
             End If
             opendb.endconn()
+
+            If IsPostBack = True Then
+                Exit Sub
+            End If
 
             data_show("select * from tp where id<>1")
 
@@ -56,6 +64,7 @@ Public Class sysgl_xmtp
 
         If myDataSet.Tables("tp").Rows.Count > 0 Then
             gd_tp.Visible = True
+            If gd_tp.CurrentPageIndex * gd_tp.PageSize >= myDataSet.Tables("tp").Rows.Count Then gd_tp.CurrentPageIndex = Math.Max(myDataSet.Tables("tp").Rows.Count - 1, 0) \ gd_tp.PageSize
             gd_tp.DataSource = myDataSet.Tables("tp").DefaultView
             gd_tp.DataBind()
         Else

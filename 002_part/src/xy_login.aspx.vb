@@ -54,9 +54,11 @@ Public Class xy_login
         End If
 
         Response.Cookies("lguser").Value = HttpUtility.UrlEncode(Trim(TextBox1.Text))
-        Response.Cookies("lgpass").Value = HttpUtility.UrlEncode(Trim(TextBox2.Text))
         Response.Cookies("QuanXian").Value = HttpUtility.UrlEncode(quanxian)
         Response.Cookies("bm").Value = HttpUtility.UrlEncode(bm)
+        For Each name As String In LoginCookies.Names
+            Session(name) = Response.Cookies(name).Value
+        Next
         Response.Redirect("sysgl/del_info.aspx")
     End Sub
 End Class

@@ -22,7 +22,7 @@ Public Class ContentPageTests
     Public Sub ModiuserNeedsTheOldPassword()
         Site.Run(Sub()
                      Site.Query("insert into SysAdmin(AdminName,AdminPass,bm,QuanXian) values ('clerk','" & opendb.repdyh(opendb.EDcode("old", 2)) & "','总务处','管理员')")
-                     Dim page = Site.Open("sysgl/modiuser.aspx", cookies:="lguser=clerk; lgpass=old")
+                     Dim page = Site.Open("sysgl/modiuser.aspx", cookies:="lguser=clerk; lgpass=wrong")
                      Site.Fill(page, "TextBox1", "wrong", "TextBox2", "new", "TextBox3", "new")
                      Site.Click(page, "Button1")
                      Assert.Contains("旧密码不能为空或有误", Site.Output(page))
@@ -81,15 +81,20 @@ Public Class ContentPageTests
     Public Sub UploadSavesTheAllowedKindOnly(ByVal path As String, ByVal name As String, ByVal box As String)
         Site.Run(Sub(a)
                      Dim file = IO.Path.Combine(HttpRuntime.AppDomainAppPath, "uploadfile", a(1))
-                     IO.File.Delete(file)
-                     Dim page = Site.Open(a(0), body:=Site.Upload("UploadFile1", "C:\clips\" & a(1), "data"), contentType:="multipart/form-data; boundary=b")
-                     Site.Click(page, "Buttona1")
-                     Assert.Equal("data", IO.File.ReadAllText(file))
-                     Assert.Equal("uploadfile\" & a(1), Site.Box(page, a(2)).Text)
-                     page = Site.Open(a(0), body:=Site.Upload("UploadFile1", "b.exe", "data"), contentType:="multipart/form-data; boundary=b")
-                     Site.Click(page, "Buttona1")
-                     Assert.Contains(".exe 类型的文件不能提交", Site.Output(page))
-                     Assert.False(IO.File.Exists(IO.Path.Combine(HttpRuntime.AppDomainAppPath, "uploadfile", "b.exe")))
+                     For Each folder In {"C:\clips\", "../"}
+                         IO.File.Delete(file)
+                         Dim page = Site.Open(a(0), body:=Site.Upload("UploadFile1", folder & a(1), "data"), contentType:="multipart/form-data; boundary=b")
+                         Site.Click(page, "Buttona1")
+                         Assert.Equal("data", IO.File.ReadAllText(file))
+                         Assert.Equal("uploadfile\" & a(1), Site.Box(page, a(2)).Text)
+                     Next
+                     For Each refused In {"b.exe", "b."}
+                         IO.File.Delete(IO.Path.Combine(HttpRuntime.AppDomainAppPath, "uploadfile", refused))
+                         Dim page = Site.Open(a(0), body:=Site.Upload("UploadFile1", refused, "data"), contentType:="multipart/form-data; boundary=b")
+                         Site.Click(page, "Buttona1")
+                         Assert.Contains(IO.Path.GetExtension(refused) & " 类型的文件不能提交", Site.Output(page))
+                         Assert.False(IO.File.Exists(IO.Path.Combine(HttpRuntime.AppDomainAppPath, "uploadfile", refused)))
+                     Next
                  End Sub, path, name, box)
     End Sub
 

@@ -22,8 +22,16 @@ Public Class LoginTests
                      Assert.Matches("^[0-9]{4}$", code)
                      Dim page = Login("admin", "admin", code)
                      Assert.EndsWith("sysgl/del_info.aspx", page.Response.RedirectLocation)
-                     Assert.Equal({"admin", "admin", HttpUtility.UrlEncode("管理员"), HttpUtility.UrlEncode("办公室")},
-                                  {"lguser", "lgpass", "QuanXian", "bm"}.Select(Function(c) page.Response.Cookies(c).Value))
+                     Assert.Equal({"admin", HttpUtility.UrlEncode("管理员"), HttpUtility.UrlEncode("办公室")},
+                                  {"lguser", "QuanXian", "bm"}.Select(Function(c) page.Response.Cookies(c).Value))
+                     Assert.DoesNotContain("lgpass", page.Response.Cookies.AllKeys)
+                     ' The login cookies count on the session that logged in, as sent; changed, none of them counts.
+                     For Each sent In {(Site.Admin, True), (Site.Admin.Replace("lguser=admin", "lguser=teacher"), False)}
+                         Dim request = Site.Open("sysgl/del_info.aspx", cookies:=sent.Item1).Request
+                         LoginCookies.Check(HttpContext.Current)
+                         Assert.Equal(sent.Item2, {"lguser", "QuanXian", "bm"}.All(Function(c) request.Cookies(c) IsNot Nothing))
+                         Assert.Equal(sent.Item2, request.Cookies("QuanXian") IsNot Nothing)
+                     Next
                  End Sub)
     End Sub
 
@@ -56,5 +64,47 @@ Public Class LoginTests
                      Assert.Contains("验证码错误", Site.Output(Login("admin", "admin", "ab12", matchCase:=True)))
                      Assert.NotNull(Login("admin", "admin", "Ab12", matchCase:=True).Response.RedirectLocation)
                  End Sub)
+    End Sub
+
+    ' The check the client script asks for while the code is typed: in the control's case rule, and a code
+    ' guessed wrong in full three times is renewed, while shorter input counts for nothing.
+    <Fact>
+    Public Sub CaptchaCheckWhileTyping()
+        Site.Run(Sub()
+                     Dim check = Function(typed As String) Encoding.UTF8.GetString(Site.Get("xy_login.aspx", "___command=GetIsValidate&___param=" & typed))
+                     Site.Session(Field) = "AB12"
+                     Assert.Equal({"False", "False", "False", "True"}, {"A", "AB", "AB1", "ab12"}.Select(check))
+                     Assert.Equal({"False", "False", "False", "False"}, {"0000", "0000", "0000", "AB12"}.Select(check))
+                     Assert.NotEqual("AB12", Site.Session(Field))
+                 End Sub)
+    End Sub
+
+    ' After a post the control shows the error icon and alert only when the posted code was wrong.
+    <Fact>
+    Public Sub CaptchaErrorShownForAWrongPostOnly()
+        Site.Run(Sub()
+                     For Each typed In {("k7qz", "display:none;", False), ("k7qx", "", True)}
+                         Site.Session(Field) = "K7QZ"
+                         Dim page = Site.Open("xy_login.aspx", cookies:="", body:=Encoding.UTF8.GetBytes(HttpUtility.UrlEncode(Field) & "=" & typed.Item1))
+                         Dim control = CType(page.FindControl("AuthCode1"), AuthCode)
+                         control.ErrorShowType = ErrorShowTypes.ImageAndAlert
+                         Site.Raise(control, "OnPreRender")
+                         Dim html As New IO.StringWriter
+                         control.RenderControl(New HtmlTextWriter(html))
+                         Assert.Contains("title=""验证码错误!"" style=""" & typed.Item2 & """", html.ToString())
+                         Assert.Equal(typed.Item3, page.ClientScript.IsStartupScriptRegistered(page.GetType(), "___authScript"))
+                         Assert.True(page.ClientScript.IsStartupScriptRegistered(page.GetType(), "___authValidateScript"))
+                     Next
+                 End Sub)
+    End Sub
+
+    ' The image style's converter gives back a custom colour as it was.
+    <Fact>
+    Public Sub CaptchaStyleKeepsACustomColour()
+        Dim control As New AuthCode
+        control.ImageStyle.ImgBgColor = Drawing.Color.FromArgb(255, 18, 52, 86)
+        Dim converter = ComponentModel.TypeDescriptor.GetProperties(control)("ImageStyle").Converter
+        Dim back = CType(converter.ConvertFrom(converter.ConvertToString(control.ImageStyle)), ImageStyle)
+        Assert.Equal(control.ImageStyle.ImgBgColor.ToArgb(), back.ImgBgColor.ToArgb())
     End Sub
 End Class

@@ -10,6 +10,13 @@ Public Class NewsTests
         Return Site.Table("select nclassid,anclassid from nclass where classname='" & name & "'")(0)
     End Function
 
+    ' Another user's page meanwhile lists other sub-classes (none of this test's); then this request goes on.
+    Private Shared Sub OtherUserOpens(ByVal path As String)
+        Dim context = HttpContext.Current
+        CallByName(Site.Open(path), "nclass", CallType.Let, New Object() {New String() {"0"}})
+        HttpContext.Current = context
+    End Sub
+
     Private Shared Function Editor(ByVal page As Page) As FredCK.FCKeditorV2.FCKeditor
         Return CType(page.FindControl("FCKeditor1"), FredCK.FCKeditorV2.FCKeditor)
     End Function
@@ -19,8 +26,9 @@ Public Class NewsTests
         Site.Run(Sub()
                      Dim page = Site.Open("sysgl/info.aspx")
                      Dim ids = SubClass(page, "通知公告")
-                     sysgl_info.nclass = {ids(0)}
-                     sysgl_info.anclass = {ids(1)}
+                     CType(page, sysgl_info).nclass = {ids(0)}
+                     CType(page, sysgl_info).anclass = {ids(1)}
+                     OtherUserOpens("sysgl/info.aspx")
                      Site.Fill(page, "TextBox4", "开学典礼", "TextBox5", "pic.jpg", "TextBox6", "", "TextBox11", "uploadfile\b.flv")
                      Editor(page).Value = "<p>典礼</p>"
                      CType(page.FindControl("CheckBox2"), CheckBox).Checked = True
@@ -56,6 +64,17 @@ Public Class NewsTests
                      Assert.Equal(1L, Site.Query("select count(*) from Product where ProductID=" & mine))
                      Site.Command(page, "del_info", mine, "Edit")
                      Assert.StartsWith("modiinfo.aspx?id=" & mine & "&t=", page.Response.RedirectLocation.Substring(page.Response.RedirectLocation.IndexOf("modiinfo")))
+                     ' Deleting the only row of the last grid page shows the page before it.
+                     While CLng(Site.Query("select count(*) from Product")) Mod 10 <> 1 OrElse CLng(Site.Query("select count(*) from Product")) < 11
+                         Site.Query("insert into Product(ProductName,infofrom,ChangeDate) values ('通知','总务处','2026-1-3')")
+                     End While
+                     page = Site.Open("sysgl/del_info.aspx")
+                     CType(page, sysgl_del_info).mypage(Nothing, New DataGridPageChangedEventArgs(Nothing, CInt(Site.Query("select count(*) / 10 from Product"))))
+                     grid = CType(page.FindControl("del_info"), DataGrid)
+                     Dim last = grid.DataKeys(0)
+                     Site.Command(page, "del_info", last, "Delete")
+                     Assert.Equal(0L, Site.Query("select count(*) from Product where ProductID=" & last))
+                     Assert.Equal(10, grid.Items.Count)
                  End Sub)
     End Sub
 
@@ -66,8 +85,9 @@ Public Class NewsTests
                      Dim id = Site.Query("select ProductID from Product where ProductName='旧标题'")
                      Dim page = Site.Open("sysgl/modiinfo.aspx", "ID=" & id)
                      Dim ids = SubClass(page, "校园动态")
-                     sysgl_modiinfo.nclass = {ids(0)}
-                     sysgl_modiinfo.anclass = {ids(1)}
+                     CType(page, sysgl_modiinfo).nclass = {ids(0)}
+                     CType(page, sysgl_modiinfo).anclass = {ids(1)}
+                     OtherUserOpens("sysgl/modiinfo.aspx")
                      Site.Fill(page, "TextBox4", "新标题", "TextBox5", "", "TextBox6", "", "TextBox11", "")
                      Editor(page).Value = "<p>新内容, 'x'</p>"
                      CType(page.FindControl("CheckBox1"), CheckBox).Checked = True

@@ -52,7 +52,23 @@ Public Class OpendbTests
     Public Sub QxokLooksUpTheUsersGroup()
         Site.Run(Sub()
                      Assert.True(opendb.Open("gwyks"))
-                     Assert.Equal({1, 0, 0}, {opendb.qxok("admin", "导航管理"), opendb.qxok("admin", "无此权限"), opendb.qxok("nobody", "导航管理")})
+                     Assert.Equal({1, 0, 0, 0}, {opendb.qxok("admin", "导航管理"), opendb.qxok("admin", "无此权限"), opendb.qxok("nobody", "导航管理"), opendb.qxok("admin", "管理")})
+                     opendb.endconn()
+                 End Sub)
+    End Sub
+
+    ' One request's Open and endconn on another thread leave this request's connection open.
+    <Fact>
+    Public Sub EachRequestKeepsItsConnection()
+        Site.Run(Sub()
+                     Assert.True(opendb.Open("gwyks"))
+                     Dim other As New Threading.Thread(Sub()
+                                                           opendb.Open("gwyks")
+                                                           opendb.endconn()
+                                                       End Sub)
+                     other.Start()
+                     other.Join()
+                     Assert.True(opendb.Exec_Comm("update tp set xmsum=xmsum where id=1"))
                      opendb.endconn()
                  End Sub)
     End Sub

@@ -53,6 +53,7 @@ namespace melnotix.AutoAuthCode
                 try
                 {
                     HttpContext.Current.Session[textID] = value;
+                    HttpContext.Current.Session.Remove(textID + "$tries");
                 }
                 catch{}
             }
@@ -62,6 +63,7 @@ namespace melnotix.AutoAuthCode
         /// </summary>
         public void ClearSession()
         {
+            if (textID == "") GetID();
             HttpContext.Current.Session.Remove(textID);
         }
 
@@ -195,6 +197,10 @@ namespace melnotix.AutoAuthCode
 
 
         private ImageStyle imageStyle = new ImageStyle();
+        /// <summary>
+        /// 回发的验证码是否正确：在存入新验证码之前得出
+        /// </summary>
+        private bool postedIsMatch;
         #endregion
 
         #region 生成验证码
@@ -217,9 +223,10 @@ namespace melnotix.AutoAuthCode
                 return;
             }
             if (textID == "") GetID();
+            postedIsMatch = IsMatch;
             Text = GetCodeString();
             string alertScript = "";
-            if (this.Page != null && this.Page.IsPostBack && !IsMatch
+            if (this.Page != null && this.Page.IsPostBack && !postedIsMatch
                 && (ErrorShowType == ErrorShowTypes.ImageAndAlert || ErrorShowType == ErrorShowTypes.AlertMessage)
                 )
             {
@@ -231,7 +238,7 @@ namespace melnotix.AutoAuthCode
             if (alertScript != "")
                 this.Page.ClientScript.RegisterStartupScript(this.Page.GetType(), "___authScript", alertScript);
             if (validateScript != "")
-                this.Page.ClientScript.RegisterStartupScript(this.Page.GetType(), "___authScript", validateScript);
+                this.Page.ClientScript.RegisterStartupScript(this.Page.GetType(), "___authValidateScript", validateScript);
             this.Page.ClientScript.RegisterClientScriptInclude("___ajax", this.Page.ClientScript.GetWebResourceUrl(this.GetType(), "melnotix.AutoAuthCode.script.js"));
             base.OnPreRender(e);
         }
@@ -282,10 +289,10 @@ namespace melnotix.AutoAuthCode
                 string onClickScript = "";
                 if (EnableNextImgText && IsShowNextImgText)
                 {
-                    onClickScript = "\n         <td style=\"padding:0;margin:0;height:25px;line-height:25px;\" valign=\"bottom\">\n             <span style=\"cursor:pointer;color:#ff7755; font-size:12px;text-decoration:underline;\" \n             onclick=\"document.getElementById('" + textID + IdSeparator + "img').src='?" + textID + "=c" + (new Random().Next(10000, 55555)) + "&___clientRandom='+Math.random()\" >换一张图片</span>\n         </td>";
+                    onClickScript = "\n         <td style=\"padding:0;margin:0;height:25px;line-height:25px;\" valign=\"bottom\">\n             <span style=\"cursor:pointer;color:#ff7755; font-size:12px;text-decoration:underline;\" \n             onclick=\"document.getElementById('" + textID + IdSeparator + "img').src='?" + textID + "=c" + (new Random().Next(10000, 55555)) + "&___clientRandom='+Math.random()\" >" + NextImgText + "</span>\n         </td>";
                 }
                 string display = "display:none;";
-                if (this.Page != null && this.Page.IsPostBack && !IsMatch
+                if (this.Page != null && this.Page.IsPostBack && !postedIsMatch
                     && (ErrorShowType == ErrorShowTypes.ImageAndAlert || ErrorShowType == ErrorShowTypes.ImageOnRight)
                     )
                     display = "";
@@ -294,7 +301,7 @@ namespace melnotix.AutoAuthCode
                 string p = "";
                 if (LayoutDirection == LayoutDirections.Vertical)
                     p = "\n     </tr><tr>";
-                output.Write("\n <table border=\"0\" cellpadding=\"0\" cellspacing=\"2\" style=\"height:25px;\" >\n     <tr>\n         <td style=\"padding:0;margin:0;height:25px;\" >\n             <table cellpadding=\"0\" cellspacing=\"0\"><tr><td>\n                 <input type=\"text\" title=\"请输入右边图片显示的字符\" onblur=\"GetIsValidate(this.value);\" onkeyup=\"GetIsValidate(this.value);\" onmouseup=\"GetIsValidate(this.value);\" onchange=\"GetIsValidate(this.value);\" style=\"width:" + this.TextControlWidth + "\" id=\"" + textID + "\" name=\"" + textID + "\" value=\"" + HttpUtility.HtmlAttributeEncode(lastValue) + "\" />\n             </td>\n" + checkImg + "\n             </tr></table>\n         </td>" + p + "\n         <td style=\"padding:0;margin:0;padding-top:0 !important;padding-top:2px;height:25px;\">\n             <img style=\"cursor:pointer;\" title=\"换一张图片\" id=\"" + textID + IdSeparator + "img\" border=\"0\" alt=\"\" " + (!EnableNextImgText ? "" : "onclick=\"this.src='?" + textID + "=c" + (new Random().Next(100000, 555555)) + "&___clientRandom='+Math.random()\"") + " src=\"?" + textID + "=c" + (new Random().Next(555555, 999999)) + "\" />\n         </td>" + p + onClickScript + "\n     </tr>\n </table>\n ");
+                output.Write("\n <table border=\"0\" cellpadding=\"0\" cellspacing=\"2\" style=\"height:25px;\" >\n     <tr>\n         <td style=\"padding:0;margin:0;height:25px;\" >\n             <table cellpadding=\"0\" cellspacing=\"0\"><tr><td>\n                 <input type=\"text\" title=\"请输入右边图片显示的字符\" onblur=\"GetIsValidate(this.value);\" onkeyup=\"GetIsValidate(this.value);\" onmouseup=\"GetIsValidate(this.value);\" onchange=\"GetIsValidate(this.value);\" style=\"width:" + this.TextControlWidth + "\" id=\"" + textID + "\" name=\"" + textID + "\" value=\"" + HttpUtility.HtmlAttributeEncode(lastValue) + "\" />\n             </td>\n" + checkImg + "\n             </tr></table>\n         </td>" + p + "\n         <td style=\"padding:0;margin:0;padding-top:0 !important;padding-top:2px;height:25px;\">\n             <img style=\"cursor:pointer;\" title=\"" + NextImgText + "\" id=\"" + textID + IdSeparator + "img\" border=\"0\" alt=\"\" " + (!EnableNextImgText ? "" : "onclick=\"this.src='?" + textID + "=c" + (new Random().Next(100000, 555555)) + "&___clientRandom='+Math.random()\"") + " src=\"?" + textID + "=c" + (new Random().Next(555555, 999999)) + "\" />\n         </td>" + p + onClickScript + "\n     </tr>\n </table>\n ");
             }
             else
             {
@@ -355,6 +362,7 @@ namespace melnotix.AutoAuthCode
                 ms.Close();
                 ms.Dispose();
                 img.Dispose();
+                HttpContext.Current.Response.End();
             }
         }
         private void ParseAjaxCommand(string command, string param)
@@ -363,8 +371,17 @@ namespace melnotix.AutoAuthCode
             {
                 case "GetIsValidate":
                     {
+                        string code = Text;
+                        bool isValidate = IsMatchCase ? code == param : string.Equals(code, param, StringComparison.OrdinalIgnoreCase);
+                        // 完整长度的错误验证三次后换一个验证码，使其不能被逐一试出
+                        if (!isValidate && param != null && param.Length == code.Length)
+                        {
+                            int tries = HttpContext.Current.Session[textID + "$tries"] == null ? 1 : (int)HttpContext.Current.Session[textID + "$tries"] + 1;
+                            HttpContext.Current.Session[textID + "$tries"] = tries;
+                            if (tries >= 3) Text = GetCodeString();
+                        }
                         HttpContext.Current.Response.Clear();
-                        HttpContext.Current.Response.Write(Text == param);
+                        HttpContext.Current.Response.Write(isValidate);
                         HttpContext.Current.Response.End();
                     }
                     break;

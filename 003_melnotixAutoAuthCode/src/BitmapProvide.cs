@@ -32,11 +32,12 @@ namespace melnotix.AutoAuthCode
                 codeSize.Width > imgStyle.ImgSize.Width ? codeSize.Width : imgStyle.ImgSize.Width,
                 codeSize.Height > imgStyle.ImgSize.Height ? codeSize.Height : imgStyle.ImgSize.Height);
 
+            g.Dispose();
+            image.Dispose();
             //按照计算处理的大小绘制图片的 
             image = new Bitmap((int)imgSize.Width, (int)imgSize.Height);
             // The Graphics must be recreated on the resized bitmap, or drawing would go to the
             // discarded one.
-            g = Graphics.FromImage(image);
             g = Graphics.FromImage(image);
             g.SmoothingMode = SmoothingMode.HighQuality; //使绘图质量最高，即消除锯齿
             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit;
@@ -48,7 +49,8 @@ namespace melnotix.AutoAuthCode
                 case ImageTypes.SimpleNoiseLine: DrawNoiseLine(ref g, ref image, font, codeText, imgStyle); break;
                 case ImageTypes.GridBackground: DrawGrid(ref g, ref image, font, codeText, imgStyle); break;
             }
-            
+            g.Dispose();
+            font.Dispose();
             return image;
         }
 
@@ -67,7 +69,7 @@ namespace melnotix.AutoAuthCode
                 int x2 = r.Next(image.Width);
                 int y1 = r.Next(image.Height);
                 int y2 = r.Next(image.Height);
-                g.DrawLine(new Pen(imgStyle.ImgNoiseColor), x1, y1, x2, y2);
+                using (Pen pen = new Pen(imgStyle.ImgNoiseColor)) g.DrawLine(pen, x1, y1, x2, y2);
             }
             //绘制字符
             LinearGradientBrush brush = new LinearGradientBrush(

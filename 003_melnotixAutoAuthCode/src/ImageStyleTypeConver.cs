@@ -52,17 +52,25 @@ namespace melnotix.AutoAuthCode
                     if (items[i].Contains("="))
                         valueDic.Add(items[i].Substring(0,items[i].IndexOf("=")), items[i].Substring(items[i].IndexOf("=")+1));
                 }
-                if (valueDic.ContainsKey("ImgBgColor")) imgStyle.ImgBgColor = Color.FromName(valueDic["ImgBgColor"]);
-                if (valueDic.ContainsKey("ImgBorderColor")) imgStyle.ImgBorderColor = Color.FromName(valueDic["ImgBorderColor"]);
-                if (valueDic.ContainsKey("ImgNoiseColor")) imgStyle.ImgNoiseColor = Color.FromName(valueDic["ImgNoiseColor"]);
-                if (valueDic.ContainsKey("TextColor1")) imgStyle.TextColor1 = Color.FromName(valueDic["TextColor1"]);
-                if (valueDic.ContainsKey("TextColor2")) imgStyle.TextColor2 = Color.FromName(valueDic["TextColor2"]);
+                if (valueDic.ContainsKey("ImgBgColor")) imgStyle.ImgBgColor = ToColor(valueDic["ImgBgColor"]);
+                if (valueDic.ContainsKey("ImgBorderColor")) imgStyle.ImgBorderColor = ToColor(valueDic["ImgBorderColor"]);
+                if (valueDic.ContainsKey("ImgNoiseColor")) imgStyle.ImgNoiseColor = ToColor(valueDic["ImgNoiseColor"]);
+                if (valueDic.ContainsKey("TextColor1")) imgStyle.TextColor1 = ToColor(valueDic["TextColor1"]);
+                if (valueDic.ContainsKey("TextColor2")) imgStyle.TextColor2 = ToColor(valueDic["TextColor2"]);
                 if (valueDic.ContainsKey("TextFontSize")) imgStyle.TextFontSize = int.Parse(valueDic["TextFontSize"]);
                 if (valueDic.ContainsKey("Width")) imgStyle.Width = int.Parse(valueDic["Width"]);
                 if (valueDic.ContainsKey("Height")) imgStyle.Height = int.Parse(valueDic["Height"]);
                 return imgStyle;
             }
             return imgStyle;
+        }
+        /// <summary>
+        /// 颜色名称转换为颜色：已知颜色按名称，自定义颜色按 Color.Name 给出的十六进制 ARGB 值
+        /// </summary>
+        private static Color ToColor(string name)
+        {
+            int argb;
+            return int.TryParse(name, NumberStyles.HexNumber, CultureInfo.InvariantCulture, out argb) ? Color.FromArgb(argb) : Color.FromName(name);
         }
         /// <summary>
         /// 从ImageStyle类转换为其他类型
