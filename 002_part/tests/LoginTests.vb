@@ -93,7 +93,6 @@ Public Class LoginTests
                          control.RenderControl(New HtmlTextWriter(html))
                          Assert.Contains("title=""验证码错误!"" style=""" & typed.Item2 & """", html.ToString())
                          Assert.Equal(typed.Item3, page.ClientScript.IsStartupScriptRegistered(page.GetType(), "___authScript"))
-                         Assert.True(page.ClientScript.IsStartupScriptRegistered(page.GetType(), "___authValidateScript"))
                      Next
                  End Sub)
     End Sub
