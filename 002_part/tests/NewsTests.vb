@@ -1,6 +1,6 @@
 ' The news pages: publish, the list by role, edit.
 Public Class NewsTests
-    ' Page_Load lists the sub-classes the user may publish in, with their ids in Public Shared arrays; the test
+    ' Page_Load lists the sub-classes the user may publish in, with their ids in the page's nclass and anclass; the test
     ' lists the one it uses, made here under a class that the administrators' group may publish in.
     Private Shared Function SubClass(ByVal page As Page, ByVal name As String) As String()
         Site.Query("insert into anclass(classname,anclassidorder,anweb,showorder) values ('" & name & "类',9,'#',0)")

@@ -16,7 +16,7 @@ Public Class Site
     Private Shared Host As Site
     Public Shared ReadOnly Root As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "site")
     Public Shared ReadOnly Session As New SessionStateItemCollection
-    Public Const Admin As String = "lguser=admin; lgpass=admin; QuanXian=%e7%ae%a1%e7%90%86%e5%91%98; bm=%e5%8a%9e%e5%85%ac%e5%ae%a4"
+    Public Const Admin As String = "lguser=admin; QuanXian=%e7%ae%a1%e7%90%86%e5%91%98; bm=%e5%8a%9e%e5%85%ac%e5%ae%a4"
 
     ' Runs a test's body in the host's domain; a failure there comes back as its text.
     Public Shared Sub Run(ByVal body As Action)
