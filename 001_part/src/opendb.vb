@@ -13,18 +13,14 @@ Public Class opendb
         '建立打开数据库连接设置默认值
         Try
 
-            Dim strTemp, strTemp2, strTemp3 As String
-            Dim strTmp1 As String = ""
-            Dim strTmp2 As String = ""
+            Dim strConn As String
             Dim data_name2 As String = ""
-            strTemp = ""
-            strTemp2 = ""
 
             data_name2 = Trim(ConfigurationManager.AppSettings("data_name2"))
 
-            strTemp2 = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & data_name2
+            strConn = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & data_name2
             Conn = New OleDbConnection
-            Conn.ConnectionString = strTemp2
+            Conn.ConnectionString = strConn
             Conn.Open()
             Open = True
         Catch
@@ -54,14 +50,14 @@ Public Class opendb
         Dim strConn As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & excelname & ";Extended Properties=Excel 8.0;"
         Dim conn As New OleDbConnection(strConn)
         Dim myadapter As New OleDbDataAdapter(strSql, conn)
-        Dim gelu As New DataSet
+        Dim ds As New DataSet
         Try
             conn.Open()
-            myadapter.Fill(gelu, mytable)
+            myadapter.Fill(ds, mytable)
             conn.Close()
             conn.Dispose()
             myadapter.Dispose()
-            getexcelds = gelu
+            getexcelds = ds
         Catch
             conn.Dispose()
             getexcelds = Nothing
