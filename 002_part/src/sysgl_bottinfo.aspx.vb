@@ -11,7 +11,7 @@ Public Class sysgl_bottinfo
     Protected WithEvents Button1 As Global.System.Web.UI.WebControls.Button
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
-    Public tile1 As String
+    Public title1 As String
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         If opendb.Open("gwyks") = False Then
@@ -53,29 +53,29 @@ Public Class sysgl_bottinfo
         Dim userquerystr As String = opendb.cutsql(Request.QueryString("ID"))
         Select Case userquerystr
             Case 0 '校长寄语信息
-                tile1 = "校长寄语信息修改"
+                title1 = "校长寄语信息修改"
             Case 1 '左广告一信息
-                tile1 = "左广告一信息修改"
+                title1 = "左广告一信息修改"
             Case 2 '专题专栏信息
-                tile1 = "专题专栏信息修改"
+                title1 = "专题专栏信息修改"
             Case 3 '在线咨询信息
-                tile1 = "在线咨询信息修改"
+                title1 = "在线咨询信息修改"
             Case 4 '顶部链接信息
-                tile1 = "顶部链接信息修改"
+                title1 = "顶部链接信息修改"
             Case 5 '底部链接信息
-                tile1 = "底部链接信息修改"
+                title1 = "底部链接信息修改"
             Case 6 '底部信息信息
-                tile1 = "底部信息信息修改"
+                title1 = "底部信息信息修改"
             Case 7 '顶部横幅信息
-                tile1 = "顶部横幅信息修改"
+                title1 = "顶部横幅信息修改"
             Case 8 '横幅一信息
-                tile1 = "横幅一信息修改"
+                title1 = "横幅一信息修改"
             Case 9 '横幅二信息
-                tile1 = "横幅二信息修改"
+                title1 = "横幅二信息修改"
             Case 10 '横幅三信息
-                tile1 = "横幅三信息修改"
+                title1 = "横幅三信息修改"
             Case Else '没有的操作
-                tile1 = "出错操作"
+                title1 = "出错操作"
                 Button1.Enabled = False
         End Select
     End Sub
@@ -127,7 +127,7 @@ Public Class sysgl_bottinfo
                 Case 10 '横幅三信息
                     sqlstr = "select banner3 from baseinfo"
                 Case Else '没有的操作
-                    tile1 = "出错操作"
+                    title1 = "出错操作"
                     Button1.Enabled = False
                     Exit Sub
             End Select
@@ -143,8 +143,7 @@ Public Class sysgl_bottinfo
                 myReader = myoleDbCommand.ExecuteReader()
 
                 If myReader.Read = True Then
-                    Dim xx As String = opendb.cutsql(Request.QueryString("ID"))
-                    Select Case xx
+                    Select Case userquerystr
                         Case 0 '校长寄语信息
                             If IsDBNull(myReader.Item("xzjy")) = False Then
                                 FCKeditor1.Value = myReader.Item("xzjy")

@@ -7,7 +7,7 @@
 </head>
 <body>
     <form id="form1" runat="server">
-        <h3><%= tile1 %></h3>
+        <h3><%= title1 %></h3>
         <table>
             <tr><td><FCKeditorV2:FCKeditor ID="FCKeditor1" runat="server" /></td></tr>
             <tr><td><asp:Button ID="Button1" runat="server" Text="保存" /></td></tr>
