@@ -47,9 +47,9 @@ Partial Class sysgl_menu
             tempo = ""
             Do While anclass_read.Read()
                 If j > UBound(anclass, 2) Then ReDim Preserve anclass(6, j)
-                anclass(1, j) = CType(anclass_read("anclassid"), String)
-                anclass(2, j) = CType(anclass_read("classname"), String)
-                anclass(3, j) = CType(anclass_read("anweb"), String)
+                anclass(1, j) = anclass_read("anclassid")
+                anclass(2, j) = anclass_read("classname")
+                anclass(3, j) = anclass_read("anweb")
                 Call outnclass(anclass(1, j), j)
                 tempo = tempo & anclass(5, j)
                 If anclass(3, j) = "#" Then anclass(3, j) = "class.aspx?id=" & anclass_read("anclassid")
