@@ -57,7 +57,7 @@ Partial Class sysgl_mageuser
         Dim SqlS As String = "select * from SysAdmin where id=" & okid
         Dim models As DataSet
         models = New DataSet
-        Dim admi As String
+        Dim quanxian As String
 
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
@@ -69,17 +69,17 @@ Partial Class sysgl_mageuser
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Else
                 opendb.endconn()
-                admi = ""
+                quanxian = ""
                 If models.Tables("SysAdmin").Rows.Count > 0 Then
                     TextBox1.Text = models.Tables("SysAdmin").Rows(0).Item("AdminName")
                     TextBox3.Text = opendb.EDcode(opendb.repdyh2(models.Tables("SysAdmin").Rows(0).Item("AdminPass")), 2)
                     TextBox2.Text = models.Tables("SysAdmin").Rows(0).Item("bm")
-                    admi = models.Tables("SysAdmin").Rows(0).Item("QuanXian")
+                    quanxian = models.Tables("SysAdmin").Rows(0).Item("QuanXian")
                     Dim chck As CheckBox
                     Dim i As Integer
                     For i = 0 To classnum - 1
                         chck = CType(php.FindControl("checkclass" & i.ToString), CheckBox)
-                        If StrComp(admi, chck.Text, CompareMethod.Text) = 0 Then
+                        If StrComp(quanxian, chck.Text, CompareMethod.Text) = 0 Then
                             chck.Checked = True
                         Else
                             chck.Checked = False
@@ -168,18 +168,18 @@ Partial Class sysgl_mageuser
         End If
         Dim chck As CheckBox
         Dim i As Integer
-        Dim str1 As String = ""
+        Dim quanxian As String = ""
         For i = 0 To classnum - 1
             chck = CType(php.FindControl("checkclass" & i.ToString), CheckBox)
             If chck.Checked = True Then
-                str1 = chck.Text
+                quanxian = chck.Text
             End If
         Next
 
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
         Else
-            If opendb.Exec_Comm("update SysAdmin set AdminName='" & Replace(Trim(TextBox1.Text), "'", "''") & "',bm='" & Replace(Trim(TextBox2.Text), "'", "''") & "',AdminPass='" & opendb.repdyh(opendb.EDcode(Trim(TextBox3.Text), 2)) & "',QuanXian='" & str1 & "' where id=" & okid) Then
+            If opendb.Exec_Comm("update SysAdmin set AdminName='" & Replace(Trim(TextBox1.Text), "'", "''") & "',bm='" & Replace(Trim(TextBox2.Text), "'", "''") & "',AdminPass='" & opendb.repdyh(opendb.EDcode(Trim(TextBox3.Text), 2)) & "',QuanXian='" & quanxian & "' where id=" & okid) Then
                 Response.Write("<script>alert('修改成功！');</script>")
             Else
                 Response.Write("<script>alert('修改失败！');</script>")
@@ -212,15 +212,15 @@ Partial Class sysgl_mageuser
         Else
             Dim chck As CheckBox
             Dim i As Integer
-            Dim str1 As String = ""
+            Dim quanxian As String = ""
             For i = 0 To classnum - 1
                 chck = CType(php.FindControl("checkclass" & i.ToString), CheckBox)
                 If chck.Checked = True Then
-                    str1 = chck.Text
+                    quanxian = chck.Text
                 End If
             Next
 
-            If opendb.Exec_Comm("insert into SysAdmin(AdminName,bm,AdminPass,QuanXian) values ('" & Replace(Trim(TextBox1.Text), "'", "''") & "','" & Replace(Trim(TextBox2.Text), "'", "''") & "','" & opendb.repdyh(opendb.EDcode(Trim(TextBox3.Text), 2)) & "','" & str1 & "')") Then
+            If opendb.Exec_Comm("insert into SysAdmin(AdminName,bm,AdminPass,QuanXian) values ('" & Replace(Trim(TextBox1.Text), "'", "''") & "','" & Replace(Trim(TextBox2.Text), "'", "''") & "','" & opendb.repdyh(opendb.EDcode(Trim(TextBox3.Text), 2)) & "','" & quanxian & "')") Then
                 Response.Write("<script>alert('增加成功！');</script>")
             Else
                 Response.Write("<script>alert('增加失败！');</script>")

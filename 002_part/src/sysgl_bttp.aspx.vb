@@ -18,11 +18,11 @@ Public Class sysgl_bttp
             Response.Write("请联系开发商：www.vendor.example")
             Response.End()
         End If
-        Dim gxznowname As String = ""
+        Dim lguser As String = ""
         If Request.Cookies("lguser") IsNot Nothing Then
-            gxznowname = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+            lguser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
         End If
-        If gxznowname = "" Then
+        If lguser = "" Then
             Response.Redirect("../xy_login.aspx")
             Exit Sub
         End If

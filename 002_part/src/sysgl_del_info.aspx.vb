@@ -67,10 +67,10 @@ Partial Public Class sysgl_del_info
             Response.End()
         End If
 
-        Dim ldtuser As String = ""
-        If Request.Cookies("lguser") IsNot Nothing Then ldtuser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+        Dim lguser As String = ""
+        If Request.Cookies("lguser") IsNot Nothing Then lguser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
 
-        If ldtuser <> "" Then
+        If lguser <> "" Then
             If opendb.Open("gwyks") = False Then
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub
@@ -110,7 +110,7 @@ Partial Public Class sysgl_del_info
 
     Protected Sub Butaddall_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Butaddall.Click
         Dim ddi As DataGridItem
-        Dim ok As Boolean
+        Dim failed As Boolean
         Dim cjok As Integer
         Dim chkd As CheckBox
         Dim lab As Label
@@ -120,15 +120,15 @@ Partial Public Class sysgl_del_info
             If chkd.Checked Then
                 cjok = cjok + 1
                 If okbbsdele(lab.Text) Then
-                    ok = False
+                    failed = False
                 Else
-                    ok = True
+                    failed = True
                     Exit For
                 End If
             End If
         Next ddi
         If cjok > 0 Then
-            If ok Then
+            If failed Then
                 Me.Label5.Text = "警告:" & Err.Description
             Else
                 Me.Label5.Text = "删除成功！"

@@ -67,9 +67,9 @@ Partial Class sysgl_info
                         Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                         Exit Sub
                     End If
-                    Dim ppp As String
-                    ppp = outqx2(cust.Tables("nclass").Rows(i).Item("anclassid"))
-                    If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), ppp) <> 0 Then
+                    Dim classname As String
+                    classname = outqx2(cust.Tables("nclass").Rows(i).Item("anclassid"))
+                    If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), classname) <> 0 Then
                         dList1.Items.Add(cust.Tables("nclass").Rows(i).Item("classname"))
                         nclass(pp) = cust.Tables("nclass").Rows(i).Item("nclassid").ToString
                         anclass(pp) = cust.Tables("nclass").Rows(i).Item("anclassid").ToString
@@ -94,15 +94,15 @@ Partial Class sysgl_info
         cmd.Parameters.AddWithValue("?", temp)
         cmd.CommandTimeout = 120
         rs = cmd.ExecuteReader()
-        Dim nn As String
-        nn = "1"
+        Dim classname As String
+        classname = "1"
         Try
             If rs.Read Then
                 If Not IsDBNull(rs.Item("classname")) Then
-                    nn = rs.Item("classname")
+                    classname = rs.Item("classname")
                 End If
             Else
-                nn = "1"
+                classname = "1"
             End If
         Finally
             rs.Close()
@@ -110,7 +110,7 @@ Partial Class sysgl_info
             cmd.Dispose()
             cmd = Nothing
         End Try
-        Return nn
+        Return classname
     End Function
     Protected Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
         If dList1.SelectedIndex < 0 Then Response.Write("<script>alert('权限不足！');</script>") : Exit Sub
@@ -118,9 +118,9 @@ Partial Class sysgl_info
         Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
         End If
-        Dim pa As String
-        pa = outqx2(anclass(dList1.SelectedIndex))
-        If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), pa) = 0 Then
+        Dim classname As String
+        classname = outqx2(anclass(dList1.SelectedIndex))
+        If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), classname) = 0 Then
                     endconn()
 
             Response.Write("<script>alert('权限不足！');</script>")
@@ -196,29 +196,29 @@ Partial Class sysgl_info
     End Sub
 
     Protected Sub Buttona1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Buttona1.Click
-        Dim str As String
-        Dim sta() As String
+        Dim allowExt As String
+        Dim parts() As String
         Dim fpath As String
-        Dim svName As String, flName As String
+        Dim filename As String, fileExt As String
         If UploadFile1.PostedFile.ContentLength = 0 Then
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
             Exit Sub
         End If
-        sta = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
-        svName = sta(sta.Length - 1)
-        flName = LCase(IO.Path.GetExtension(svName))
-        str = ".flv"
+        parts = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
+        filename = parts(parts.Length - 1)
+        fileExt = LCase(IO.Path.GetExtension(filename))
+        allowExt = ".flv"
         fpath = ""
-        If flName = str Then
-            UploadFile1.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" & svName)
-            TextBox11.Text = "uploadfile\" & svName
-            fpath = "uploadfile/" & svName
+        If fileExt = allowExt Then
+            UploadFile1.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" & filename)
+            TextBox11.Text = "uploadfile\" & filename
+            fpath = "uploadfile/" & filename
             TextBox11.Focus()
             Response.Write("<script>alert('视频插入成功！');</script>")
             FCKeditor1.Value = FCKeditor1.Value + "<table align='center' style ='width: 400px;border-collapse: collapse;height: 320px;border-left-style: solid;border-left-width: 1px;border-right: 1px solid #C0C0C0;border-top-style: solid;border-top-width: 1px;border-bottom: 1px solid #C0C0C0;'><tr><td><div id='container'></div> <script type='text/javascript' src='swfobject.js'></script> <script type='text/javascript'> var s1 = new SWFObject('player.swf','ply','400','320','9','#FFFFFF'); s1.addParam('allowfullscreen','true'); s1.addParam('allowscriptaccess','always'); s1.addParam('flashvars','file=" + fpath + "&image=player.jpg'); s1.write('container'); </script></td></tr></table>"
             Exit Sub
         End If
-        Response.Write("<script>alert('" & flName & " 类型的文件不能提交！');</script>")
+        Response.Write("<script>alert('" & fileExt & " 类型的文件不能提交！');</script>")
     End Sub
 
 End Class

@@ -51,7 +51,7 @@ Public Class sysgl_modiinfo
         Dim Reader As OleDbDataReader
         Dim dr As DataSet  ''新闻表
         Dim nclassid2, czch As Int32
-        Dim anclassid, nclassid, sp_html As String
+        Dim anclassid, nclassid, classname As String
         Dim Ir As Integer
         '判断是否登陆
         If opendb.outsn = False Then
@@ -165,8 +165,8 @@ Public Class sysgl_modiinfo
                                             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                                             Exit Sub
                                         Else
-                                            sp_html = outqx2(dr.Tables("nclass").Rows(Ir).Item("anclassid"))
-                                            If opendb.qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), sp_html) <> 0 Then
+                                            classname = outqx2(dr.Tables("nclass").Rows(Ir).Item("anclassid"))
+                                            If opendb.qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), classname) <> 0 Then
                                                 dList1.Items.Add(dr.Tables("nclass").Rows(Ir).Item("classname"))
                                                 nclass(nclassid2) = dr.Tables("nclass").Rows(Ir).Item("nclassid").ToString
                                                 anclass(nclassid2) = dr.Tables("nclass").Rows(Ir).Item("anclassid").ToString
@@ -263,19 +263,19 @@ Public Class sysgl_modiinfo
     End Sub
 
     Protected Sub Buttona1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buttona1.Click
-        Dim strarry() As String
-        Dim fileExt, FileName, FilePath, filetype As String
+        Dim parts() As String
+        Dim fileExt, FileName, FilePath, allowExt As String
         '判断上传文件是否成功
         If UploadFile1.PostedFile.ContentLength = 0 Then '上传是否成功
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
         Else
-            strarry = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
-            FileName = strarry(strarry.Length - 1)
+            parts = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
+            FileName = parts(parts.Length - 1)
             '取扩展名
             fileExt = LCase(IO.Path.GetExtension(FileName))
-            filetype = ".flv"
+            allowExt = ".flv"
             FilePath = "" ''相对文件地址
-            If String.Compare(fileExt, filetype, StringComparison.OrdinalIgnoreCase) = 0 Then
+            If String.Compare(fileExt, allowExt, StringComparison.OrdinalIgnoreCase) = 0 Then
                 UploadFile1.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" & FileName)
                 TextBox11.Text = "uploadfile\" & FileName
                 FilePath = "uploadfile/" & FileName

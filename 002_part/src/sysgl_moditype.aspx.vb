@@ -153,10 +153,10 @@ Public Class sysgl_moditype
             Response.Write("请联系开发商：www.vendor.example")
             Response.End()
         End If
-        Dim bjbh As String = ""
+        Dim lguser As String = ""
 
-        If Request.Cookies("lguser") IsNot Nothing Then bjbh = System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
-        If bjbh <> "" Then
+        If Request.Cookies("lguser") IsNot Nothing Then lguser = System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+        If lguser <> "" Then
             Dim sqlstr As String
             Dim command As System.Data.OleDb.OleDbCommand
             Dim oleReader As System.Data.OleDb.OleDbDataReader

@@ -28,10 +28,10 @@ Partial Public Class sysgl_nclass
             Response.End()
         End If
 
-        Dim ldtuser As String = ""
-        If Request.Cookies("lguser") IsNot Nothing Then ldtuser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+        Dim lguser As String = ""
+        If Request.Cookies("lguser") IsNot Nothing Then lguser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
 
-        If ldtuser <> "" Then
+        If lguser <> "" Then
             If opendb.Open("gwyks") = False Then
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub

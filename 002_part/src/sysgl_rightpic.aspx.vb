@@ -10,8 +10,8 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
-        filename = Head(Head.Length - 1)
+        Dim parts As String() = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
+        filename = parts(parts.Length - 1)
         FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
         If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
@@ -33,8 +33,8 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(Replace(UploadFile2.PostedFile.FileName, "/", "\"), "\")
-        filename = Head(Head.Length - 1)
+        Dim parts As String() = Split(Replace(UploadFile2.PostedFile.FileName, "/", "\"), "\")
+        filename = parts(parts.Length - 1)
         FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
         If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
@@ -56,8 +56,8 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(Replace(UploadFile3.PostedFile.FileName, "/", "\"), "\")
-        filename = Head(Head.Length - 1)
+        Dim parts As String() = Split(Replace(UploadFile3.PostedFile.FileName, "/", "\"), "\")
+        filename = parts(parts.Length - 1)
         FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
         If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
@@ -79,8 +79,8 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(Replace(UploadFile4.PostedFile.FileName, "/", "\"), "\")
-        filename = Head(Head.Length - 1)
+        Dim parts As String() = Split(Replace(UploadFile4.PostedFile.FileName, "/", "\"), "\")
+        filename = parts(parts.Length - 1)
         FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
         If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then
@@ -102,8 +102,8 @@ Partial Class sysgl_rightpic
             FileExt As String, _
         allowExt As String
 
-        Dim Head As String() = Split(Replace(UploadFile5.PostedFile.FileName, "/", "\"), "\")
-        filename = Head(Head.Length - 1)
+        Dim parts As String() = Split(Replace(UploadFile5.PostedFile.FileName, "/", "\"), "\")
+        filename = parts(parts.Length - 1)
         FileExt = LCase(IO.Path.GetExtension(filename))
         allowExt = ".jpg.bmp.gif"
         If FileExt = "" OrElse InStr(allowExt & ".", FileExt & ".", CompareMethod.Text) <= 0 Then

@@ -23,18 +23,18 @@ Public Class sysgl_rightwav
 
     Protected Sub Buttona1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buttona1.Click
 
-        Dim fileExt, filename, fe As String
+        Dim fileExt, filename, allowExt As String
         If UploadFile1.PostedFile.ContentLength = 0 Then
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
             Exit Sub
         Else
-            Dim fildArry() As String
-            fildArry = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
-            filename = fildArry(fildArry.Length - 1)
+            Dim parts() As String
+            parts = Split(Replace(UploadFile1.PostedFile.FileName, "/", "\"), "\")
+            filename = parts(parts.Length - 1)
 
             fileExt = LCase(IO.Path.GetExtension(filename))
-            fe = ".flv"
-            If fileExt = fe Then
+            allowExt = ".flv"
+            If fileExt = allowExt Then
                 UploadFile1.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox11.Text = "uploadfile\" + filename
                 TextBox11.Focus()
@@ -46,18 +46,18 @@ Public Class sysgl_rightwav
     End Sub
 
     Protected Sub Buttona2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buttona2.Click
-        Dim fileExt, filename, fe As String
+        Dim fileExt, filename, allowExt As String
         If UploadFile2.PostedFile.ContentLength = 0 Then
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
             Exit Sub
         Else
-            Dim fildArry() As String
-            fildArry = Split(Replace(UploadFile2.PostedFile.FileName, "/", "\"), "\")
-            filename = fildArry(fildArry.Length - 1)
+            Dim parts() As String
+            parts = Split(Replace(UploadFile2.PostedFile.FileName, "/", "\"), "\")
+            filename = parts(parts.Length - 1)
 
             fileExt = LCase(IO.Path.GetExtension(filename))
-            fe = ".flv"
-            If fileExt = fe Then
+            allowExt = ".flv"
+            If fileExt = allowExt Then
                 UploadFile2.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox12.Text = "uploadfile\" + filename
                 TextBox12.Focus()
@@ -69,18 +69,18 @@ Public Class sysgl_rightwav
     End Sub
 
     Protected Sub Buttona3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buttona3.Click
-        Dim fileExt, filename, fe As String
+        Dim fileExt, filename, allowExt As String
         If UploadFile3.PostedFile.ContentLength = 0 Then
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
             Exit Sub
         Else
-            Dim fildArry() As String
-            fildArry = Split(Replace(UploadFile3.PostedFile.FileName, "/", "\"), "\")
-            filename = fildArry(fildArry.Length - 1)
+            Dim parts() As String
+            parts = Split(Replace(UploadFile3.PostedFile.FileName, "/", "\"), "\")
+            filename = parts(parts.Length - 1)
 
             fileExt = LCase(IO.Path.GetExtension(filename))
-            fe = ".flv"
-            If fileExt = fe Then
+            allowExt = ".flv"
+            If fileExt = allowExt Then
                 UploadFile3.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox13.Text = "uploadfile\" + filename
                 TextBox13.Focus()
@@ -92,18 +92,18 @@ Public Class sysgl_rightwav
     End Sub
 
     Protected Sub Buttona4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Buttona4.Click
-        Dim fileExt, filename, fe As String
+        Dim fileExt, filename, allowExt As String
         If UploadFile4.PostedFile.ContentLength = 0 Then
             Response.Write("<script>alert('上交失败或上交文件不存在！');</script>")
             Exit Sub
         Else
-            Dim fildArry() As String
-            fildArry = Split(Replace(UploadFile4.PostedFile.FileName, "/", "\"), "\")
-            filename = fildArry(fildArry.Length - 1)
+            Dim parts() As String
+            parts = Split(Replace(UploadFile4.PostedFile.FileName, "/", "\"), "\")
+            filename = parts(parts.Length - 1)
 
             fileExt = LCase(IO.Path.GetExtension(filename))
-            fe = ".flv"
-            If fileExt = fe Then
+            allowExt = ".flv"
+            If fileExt = allowExt Then
                 UploadFile4.PostedFile.SaveAs(Server.MapPath("..") & "\uploadfile\" + filename)
                 TextBox14.Text = "uploadfile\" + filename
                 TextBox14.Focus()
@@ -131,11 +131,11 @@ Public Class sysgl_rightwav
             Response.Write("请联系开发商：www.vendor.example")
             Response.End()
         End If
-        Dim gxznowname As String = ""
+        Dim lguser As String = ""
         If Request.Cookies("lguser") IsNot Nothing Then
-            gxznowname = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
+            lguser = HttpUtility.UrlDecode(Request.Cookies("lguser").Value)
         End If
-        If gxznowname = "" Then
+        If lguser = "" Then
             Response.Redirect("../xy_login.aspx")
             Exit Sub
         End If
