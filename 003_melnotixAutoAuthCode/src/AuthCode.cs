@@ -212,8 +212,7 @@ namespace melnotix.AutoAuthCode
         /// <returns></returns>
         public virtual Bitmap GetBitmap(string codeText,ImageStyle imgStyle)
         {
-            Bitmap codeImg = BitmapProvide.GetBitmap(ImageType, codeText,imgStyle);
-            return codeImg;
+            return BitmapProvide.GetBitmap(ImageType, codeText,imgStyle);
         }
         protected override void OnPreRender(EventArgs e)
         {
@@ -320,13 +319,13 @@ namespace melnotix.AutoAuthCode
         {
             List<int> rands = new List<int>();
             if ((CodeStringType & CodeStringTypes.Number) > 0)
-                for (int i =(int) '0'; i <= (int)'9'; i++)
+                for (int i = '0'; i <= '9'; i++)
                     rands.Add(i);
             if ((CodeStringType & CodeStringTypes.UpperLetter) > 0)
-                for (int i = (int)'A'; i <= (int)'Z'; i++)
+                for (int i = 'A'; i <= 'Z'; i++)
                     rands.Add(i);
             if ((CodeStringType & CodeStringTypes.LowerLetter) > 0)
-                for (int i = (int)'a'; i <= (int)'z'; i++)
+                for (int i = 'a'; i <= 'z'; i++)
                     rands.Add(i);
             RandomNumberGenerator r = RandomNumberGenerator.Create();
             byte[] buffer = new byte[4];

@@ -19,7 +19,7 @@ namespace melnotix.AutoAuthCode
         internal static Bitmap GetBitmap(ImageTypes imageType, string codeText, ImageStyle imgStyle)
         {
             //创建 自定义的字体
-            Font font = new Font("Verdana", (float)imgStyle.TextFontSize, FontStyle.Bold|FontStyle.Italic, GraphicsUnit.Pixel);
+            Font font = new Font("Verdana", imgStyle.TextFontSize, FontStyle.Bold|FontStyle.Italic, GraphicsUnit.Pixel);
             //获取默认 的位图大小
             Bitmap image = new Bitmap(50, 22);
             // This small bitmap only supplies a Graphics for measuring. The real size is the
@@ -149,15 +149,15 @@ namespace melnotix.AutoAuthCode
             for (int i = 0; i < codeText.Length; i++)
             {
                 //每个字符占用的画布的大小
-                SizeF singnCodeSize = g.MeasureString(codeText[i].ToString(), font);
+                SizeF charSize = g.MeasureString(codeText[i].ToString(), font);
 
                 //随机对 每个字 进行放缩 
                 float scaleX = r.Next(800, 1000) / 1000.0f;
                 float scaleY = r.Next(700, 1000) / 1000.0f;
-                singnCodeSize.Width *= scaleX;
-                singnCodeSize.Height *= scaleY;
+                charSize.Width *= scaleX;
+                charSize.Height *= scaleY;
                 //随机设置绘制位置
-                int y = r.Next(0, (int)(image.Height - (singnCodeSize.Height  ) * 0.7) / 2);
+                int y = r.Next(0, (int)(image.Height - (charSize.Height  ) * 0.7) / 2);
                 //随机旋转
                 float angle = r.Next(-100, 100)/10;
                  
@@ -175,7 +175,7 @@ namespace melnotix.AutoAuthCode
 
                 // Advancing by 70% of the scaled width makes neighbouring glyphs overlap. For
                 // example, a 20 px glyph scaled by 0.9 advances x by 12.
-                x += (int)((singnCodeSize.Width) * 0.7);
+                x += (int)((charSize.Width) * 0.7);
             }
             g.DrawRectangle(new Pen(imgStyle.ImgBorderColor),
                 0, 0, image.Width - 1, image.Height - 1);
