@@ -55,26 +55,26 @@ Partial Class sysgl_mageuser
     Sub gd_edit(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
         okid = gd_SysAdmin.DataKeys(e.Item.ItemIndex)
         Dim SqlS As String = "select * from SysAdmin where id=" & okid
-        Dim models As DataSet
-        models = New DataSet
+        Dim ds As DataSet
+        ds = New DataSet
         Dim quanxian As String
 
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
         Else
 
-            models = opendb.GetDS(SqlS, "SysAdmin")
-            If models Is Nothing Then
+            ds = opendb.GetDS(SqlS, "SysAdmin")
+            If ds Is Nothing Then
                 opendb.endconn()
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Else
                 opendb.endconn()
                 quanxian = ""
-                If models.Tables("SysAdmin").Rows.Count > 0 Then
-                    TextBox1.Text = models.Tables("SysAdmin").Rows(0).Item("AdminName")
-                    TextBox3.Text = opendb.EDcode(opendb.repdyh2(models.Tables("SysAdmin").Rows(0).Item("AdminPass")), 2)
-                    TextBox2.Text = models.Tables("SysAdmin").Rows(0).Item("bm")
-                    quanxian = models.Tables("SysAdmin").Rows(0).Item("QuanXian")
+                If ds.Tables("SysAdmin").Rows.Count > 0 Then
+                    TextBox1.Text = ds.Tables("SysAdmin").Rows(0).Item("AdminName")
+                    TextBox3.Text = opendb.EDcode(opendb.repdyh2(ds.Tables("SysAdmin").Rows(0).Item("AdminPass")), 2)
+                    TextBox2.Text = ds.Tables("SysAdmin").Rows(0).Item("bm")
+                    quanxian = ds.Tables("SysAdmin").Rows(0).Item("QuanXian")
                     Dim chck As CheckBox
                     Dim i As Integer
                     For i = 0 To classnum - 1
@@ -89,8 +89,8 @@ Partial Class sysgl_mageuser
                 Else
                     TextBox1.Text = ""
                 End If
-                models.Dispose()
-                models = Nothing
+                ds.Dispose()
+                ds = Nothing
             End If
         End If
 

@@ -54,26 +54,26 @@ Partial Class sysgl_mglink
     Sub gd_edit(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
         okid = gd_anclass.DataKeys(e.Item.ItemIndex)
         Dim SqlS As String = "select * from jtlink where id=" & okid
-        Dim models As DataSet
-        models = New DataSet
+        Dim ds As DataSet
+        ds = New DataSet
 
 
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
         Else
 
-            models = opendb.GetDS(SqlS, "jtlink")
-            If models Is Nothing Then
+            ds = opendb.GetDS(SqlS, "jtlink")
+            If ds Is Nothing Then
                 opendb.endconn()
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Else
                 opendb.endconn()
-                If models.Tables("jtlink").Rows.Count > 0 Then
-                    TextBox1.Text = models.Tables("jtlink").Rows(0).Item("linkname")
-                    TextBox2.Text = models.Tables("jtlink").Rows(0).Item("linkorder")
+                If ds.Tables("jtlink").Rows.Count > 0 Then
+                    TextBox1.Text = ds.Tables("jtlink").Rows(0).Item("linkname")
+                    TextBox2.Text = ds.Tables("jtlink").Rows(0).Item("linkorder")
 
-                    TextBox4.Text = models.Tables("jtlink").Rows(0).Item("linkpic")
-                    TextBox3.Text = models.Tables("jtlink").Rows(0).Item("linkurl")
+                    TextBox4.Text = ds.Tables("jtlink").Rows(0).Item("linkpic")
+                    TextBox3.Text = ds.Tables("jtlink").Rows(0).Item("linkurl")
                     TextBox1.Focus()
                 Else
                     TextBox1.Text = ""
@@ -81,8 +81,8 @@ Partial Class sysgl_mglink
                     TextBox3.Text = ""
                     TextBox4.Text = ""
                 End If
-                models.Dispose()
-                models = Nothing
+                ds.Dispose()
+                ds = Nothing
             End If
         End If
 

@@ -84,17 +84,17 @@ Public Class sysgl_bttp
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
         End If
-        Dim da As String = "1"
+        Dim xmsum As String = "1"
         If RadioButton1.Checked = True Then
-            da = "1"
+            xmsum = "1"
         End If
         If RadioButton2.Checked = True Then
-            da = "2"
+            xmsum = "2"
         End If
         If RadioButton3.Checked = True Then
-            da = "3"
+            xmsum = "3"
         End If
-        opendb.Exec_Comm("update  tp set xmname='" & Replace(Trim(TextBox1.Text), "'", "''") & "',xmsum=" & da & "  where id=1")
+        opendb.Exec_Comm("update  tp set xmname='" & Replace(Trim(TextBox1.Text), "'", "''") & "',xmsum=" & xmsum & "  where id=1")
         opendb.endconn()
         Response.Write("<script>alert('保存成功！');</script>")
     End Sub

@@ -22,23 +22,23 @@ Partial Public Class sysgl_del_info
             Exit Sub
         End If
 
-        Dim da1 As New DataSet()
-        da1 = opendb.GetDS(sqlstr, "Product")
-        If da1 Is Nothing Then
+        Dim ds As New DataSet()
+        ds = opendb.GetDS(sqlstr, "Product")
+        If ds Is Nothing Then
             opendb.endconn()
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
         End If
 
         opendb.endconn()
-        Dim zs As Integer
-        zs = da1.Tables("Product").Rows.Count
-        If Me.del_info.CurrentPageIndex * Me.del_info.PageSize >= zs Then Me.del_info.CurrentPageIndex = Math.Max(zs - 1, 0) \ Me.del_info.PageSize
-        Me.del_info.DataSource = da1.Tables("Product").DefaultView
+        Dim total As Integer
+        total = ds.Tables("Product").Rows.Count
+        If Me.del_info.CurrentPageIndex * Me.del_info.PageSize >= total Then Me.del_info.CurrentPageIndex = Math.Max(total - 1, 0) \ Me.del_info.PageSize
+        Me.del_info.DataSource = ds.Tables("Product").DefaultView
         Me.del_info.DataBind()
-        da1.Dispose()
-        da1 = Nothing
-        Me.Label4.Text = "合计：" & zs.ToString & " 条记录"
+        ds.Dispose()
+        ds = Nothing
+        Me.Label4.Text = "合计：" & total.ToString & " 条记录"
     End Sub
 
     Public Sub gd_edit(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
@@ -111,14 +111,14 @@ Partial Public Class sysgl_del_info
     Protected Sub Butaddall_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Butaddall.Click
         Dim ddi As DataGridItem
         Dim failed As Boolean
-        Dim cjok As Integer
+        Dim checkedCount As Integer
         Dim chkd As CheckBox
         Dim lab As Label
         For Each ddi In Me.del_info.Items
             chkd = ddi.FindControl("chkdel")
             lab = ddi.FindControl("labela1")
             If chkd.Checked Then
-                cjok = cjok + 1
+                checkedCount = checkedCount + 1
                 If okbbsdele(lab.Text) Then
                     failed = False
                 Else
@@ -127,7 +127,7 @@ Partial Public Class sysgl_del_info
                 End If
             End If
         Next ddi
-        If cjok > 0 Then
+        If checkedCount > 0 Then
             If failed Then
                 Me.Label5.Text = "警告:" & Err.Description
             Else

@@ -47,9 +47,9 @@ Partial Class sysgl_info
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub
             End If
-            Dim cust As New DataSet
-            cust = GetDS("select classname,nclassid,anclassid from nclass order by anclassid,nclassidorder", "nclass")
-            If cust Is Nothing Then
+            Dim ds As New DataSet
+            ds = GetDS("select classname,nclassid,anclassid from nclass order by anclassid,nclassidorder", "nclass")
+            If ds Is Nothing Then
                 endconn()
                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                 Exit Sub
@@ -57,29 +57,29 @@ Partial Class sysgl_info
             endconn()
 
             dList1.Items.Clear()
-            Dim pp As Integer
-            pp = 0
-            If cust.Tables("nclass").Rows.Count > 0 Then
-                ReDim nclass(cust.Tables("nclass").Rows.Count)
-                ReDim anclass(cust.Tables("nclass").Rows.Count)
-                For i As Integer = 0 To cust.Tables("nclass").Rows.Count - 1
+            Dim count As Integer
+            count = 0
+            If ds.Tables("nclass").Rows.Count > 0 Then
+                ReDim nclass(ds.Tables("nclass").Rows.Count)
+                ReDim anclass(ds.Tables("nclass").Rows.Count)
+                For i As Integer = 0 To ds.Tables("nclass").Rows.Count - 1
                     If Not Open("gwyks") Then
                         Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                         Exit Sub
                     End If
                     Dim classname As String
-                    classname = outqx2(cust.Tables("nclass").Rows(i).Item("anclassid"))
+                    classname = outqx2(ds.Tables("nclass").Rows(i).Item("anclassid"))
                     If qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), classname) <> 0 Then
-                        dList1.Items.Add(cust.Tables("nclass").Rows(i).Item("classname"))
-                        nclass(pp) = cust.Tables("nclass").Rows(i).Item("nclassid").ToString
-                        anclass(pp) = cust.Tables("nclass").Rows(i).Item("anclassid").ToString
-                        pp = pp + 1
+                        dList1.Items.Add(ds.Tables("nclass").Rows(i).Item("classname"))
+                        nclass(count) = ds.Tables("nclass").Rows(i).Item("nclassid").ToString
+                        anclass(count) = ds.Tables("nclass").Rows(i).Item("anclassid").ToString
+                        count = count + 1
                     End If
                     endconn()
                 Next
             End If
-            cust.Dispose()
-            cust = Nothing
+            ds.Dispose()
+            ds = Nothing
             TextBox4.Focus()
         End If
         TextBox6.Text = System.Web.HttpUtility.UrlDecode(Request.Cookies("bm").Value)

@@ -49,8 +49,8 @@ Public Class sysgl_modiinfo
         Dim sqlstr, temp1 As String
         Dim Command As OleDbCommand
         Dim Reader As OleDbDataReader
-        Dim dr As DataSet  ''新闻表
-        Dim nclassid2, czch As Int32
+        Dim ds As DataSet  ''新闻表
+        Dim count, selected As Int32
         Dim anclassid, nclassid, classname As String
         Dim Ir As Integer
         '判断是否登陆
@@ -147,42 +147,42 @@ Public Class sysgl_modiinfo
                             End Try
 
                             '生成新闻栏目
-                            dr = New DataSet
-                            dr = opendb.GetDS("select classname,nclassid,anclassid from nclass order by anclassid,nclassidorder", "nclass")
-                            If dr Is Nothing Then
+                            ds = New DataSet
+                            ds = opendb.GetDS("select classname,nclassid,anclassid from nclass order by anclassid,nclassidorder", "nclass")
+                            If ds Is Nothing Then
                                 opendb.endconn()
                                 Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                                 Exit Sub
                             Else
                                 opendb.endconn()
-                                nclassid2 = 0
+                                count = 0
                                 dList1.Items.Clear()  ''清空栏目列表
-                                czch = 0
-                                If dr.Tables("nclass").Rows.Count > 0 Then
-                                    ReDim nclass(dr.Tables("nclass").Rows.Count), anclass(dr.Tables("nclass").Rows.Count)
-                                    For Ir = 0 To dr.Tables("nclass").Rows.Count - 1
+                                selected = 0
+                                If ds.Tables("nclass").Rows.Count > 0 Then
+                                    ReDim nclass(ds.Tables("nclass").Rows.Count), anclass(ds.Tables("nclass").Rows.Count)
+                                    For Ir = 0 To ds.Tables("nclass").Rows.Count - 1
                                         If opendb.Open("gwyks") = False Then
                                             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                                             Exit Sub
                                         Else
-                                            classname = outqx2(dr.Tables("nclass").Rows(Ir).Item("anclassid"))
+                                            classname = outqx2(ds.Tables("nclass").Rows(Ir).Item("anclassid"))
                                             If opendb.qxok(System.Web.HttpUtility.UrlDecode(Request.Cookies("lguser").Value), classname) <> 0 Then
-                                                dList1.Items.Add(dr.Tables("nclass").Rows(Ir).Item("classname"))
-                                                nclass(nclassid2) = dr.Tables("nclass").Rows(Ir).Item("nclassid").ToString
-                                                anclass(nclassid2) = dr.Tables("nclass").Rows(Ir).Item("anclassid").ToString
-                                                If nclass(nclassid2) = nclassid Then
-                                                    czch = nclassid2
+                                                dList1.Items.Add(ds.Tables("nclass").Rows(Ir).Item("classname"))
+                                                nclass(count) = ds.Tables("nclass").Rows(Ir).Item("nclassid").ToString
+                                                anclass(count) = ds.Tables("nclass").Rows(Ir).Item("anclassid").ToString
+                                                If nclass(count) = nclassid Then
+                                                    selected = count
                                                 End If
-                                                nclassid2 = nclassid2 + 1
+                                                count = count + 1
                                             End If
                                             opendb.endconn()
                                         End If
                                     Next
                                 End If
-                                dr.Dispose()
-                                dr = Nothing
-                                If czch > 0 Then
-                                    dList1.SelectedIndex = czch
+                                ds.Dispose()
+                                ds = Nothing
+                                If selected > 0 Then
+                                    dList1.SelectedIndex = selected
                                 End If
                             End If
                         End If

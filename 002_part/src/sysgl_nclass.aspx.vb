@@ -49,9 +49,9 @@ Partial Public Class sysgl_nclass
                     Exit Sub
                 End If
 
-                Dim da1 As New DataSet()
-                da1 = opendb.GetDS("select classname,anclassid from anclass order by anclassidorder", "anclass")
-                If da1 Is Nothing Then
+                Dim ds As New DataSet()
+                ds = opendb.GetDS("select classname,anclassid from anclass order by anclassidorder", "anclass")
+                If ds Is Nothing Then
                     opendb.endconn()
                     Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
                     Exit Sub
@@ -60,15 +60,15 @@ Partial Public Class sysgl_nclass
                 opendb.endconn()
 
                 dlist1.Items.Clear()
-                If da1.Tables("anclass").Rows.Count > 0 Then
-                    ReDim nclass(da1.Tables("anclass").Rows.Count)
-                    For k As Integer = 0 To da1.Tables("anclass").Rows.Count - 1
-                        dlist1.Items.Add(da1.Tables("anclass").Rows(k).Item("classname"))
-                        nclass(k) = da1.Tables("anclass").Rows(k).Item("anclassid").ToString
+                If ds.Tables("anclass").Rows.Count > 0 Then
+                    ReDim nclass(ds.Tables("anclass").Rows.Count)
+                    For k As Integer = 0 To ds.Tables("anclass").Rows.Count - 1
+                        dlist1.Items.Add(ds.Tables("anclass").Rows(k).Item("classname"))
+                        nclass(k) = ds.Tables("anclass").Rows(k).Item("anclassid").ToString
                     Next
                 End If
-                da1.Dispose()
-                da1 = Nothing
+                ds.Dispose()
+                ds = Nothing
             End If
         Else
             Response.Redirect("../xy_login.aspx")
@@ -81,9 +81,9 @@ Partial Public Class sysgl_nclass
             Exit Sub
         End If
 
-        Dim da1 As New DataSet()
-        da1 = opendb.GetDS(sqlstr, "nclass")
-        If da1 Is Nothing Then
+        Dim ds As New DataSet()
+        ds = opendb.GetDS(sqlstr, "nclass")
+        If ds Is Nothing Then
             opendb.endconn()
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
@@ -91,19 +91,19 @@ Partial Public Class sysgl_nclass
 
         opendb.endconn()
 
-        If da1.Tables("nclass").Rows.Count > 0 Then
+        If ds.Tables("nclass").Rows.Count > 0 Then
             Me.Label6.Visible = False
             Me.gd_nclass.Visible = True
-            If Me.gd_nclass.CurrentPageIndex * Me.gd_nclass.PageSize >= da1.Tables("nclass").Rows.Count Then Me.gd_nclass.CurrentPageIndex = Math.Max(da1.Tables("nclass").Rows.Count - 1, 0) \ Me.gd_nclass.PageSize
-            Me.gd_nclass.DataSource = da1.Tables("nclass").DefaultView
+            If Me.gd_nclass.CurrentPageIndex * Me.gd_nclass.PageSize >= ds.Tables("nclass").Rows.Count Then Me.gd_nclass.CurrentPageIndex = Math.Max(ds.Tables("nclass").Rows.Count - 1, 0) \ Me.gd_nclass.PageSize
+            Me.gd_nclass.DataSource = ds.Tables("nclass").DefaultView
             Me.gd_nclass.DataBind()
         Else
             Me.gd_nclass.Visible = False
             Me.Label6.Visible = True
         End If
 
-        da1.Dispose()
-        da1 = Nothing
+        ds.Dispose()
+        ds = Nothing
     End Sub
 
     Public Sub mypage(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
@@ -129,31 +129,31 @@ Partial Public Class sysgl_nclass
         okid = Me.gd_nclass.DataKeys(e.Item.ItemIndex)
         Dim sqlt As String
         sqlt = "select classname,nclassidorder,nweb from nclass where nclassid=" & okid
-        Dim da As New DataSet()
+        Dim ds As New DataSet()
 
         If opendb.Open("gwyks") = False Then
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
         End If
-        da = opendb.GetDS(sqlt, "nclass")
-        If da Is Nothing Then
+        ds = opendb.GetDS(sqlt, "nclass")
+        If ds Is Nothing Then
             opendb.endconn()
             Response.Write("<script>alert('网络忙，读库数据失败！');</script>")
             Exit Sub
         End If
         opendb.endconn()
-        If da.Tables("nclass").Rows.Count > 0 Then
-            Me.TextBox1.Text = da.Tables("nclass").Rows(0).Item("classname")
-            Me.TextBox2.Text = da.Tables("nclass").Rows(0).Item("nclassidorder")
-            Me.TextBox3.Text = da.Tables("nclass").Rows(0).Item("nweb")
+        If ds.Tables("nclass").Rows.Count > 0 Then
+            Me.TextBox1.Text = ds.Tables("nclass").Rows(0).Item("classname")
+            Me.TextBox2.Text = ds.Tables("nclass").Rows(0).Item("nclassidorder")
+            Me.TextBox3.Text = ds.Tables("nclass").Rows(0).Item("nweb")
             Me.TextBox1.Focus()
         Else
             Me.TextBox1.Text = ""
             Me.TextBox2.Text = ""
             Me.TextBox3.Text = ""
         End If
-        da.Dispose()
-        da = Nothing
+        ds.Dispose()
+        ds = Nothing
     End Sub
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
